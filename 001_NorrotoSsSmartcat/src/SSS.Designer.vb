@@ -456,7 +456,7 @@ Partial Class SSS
         Me.btnExec1.Font = New System.Drawing.Font("MS UI Gothic", 20.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
         Me.btnExec1.Location = New System.Drawing.Point(18, 71)
         Me.btnExec1.Name = "btnExec1"
-        Me.btnExec1.ShowWaitWindow = ZenneNo.Forms.ButtonExBase.ShowWaitWindowList.No
+        Me.btnExec1.ShowWaitWindow = ZenneNo.Forms.ButtonExBase.ShowWaitWindowList.DispForNewJobIsMain
         Me.btnExec1.Size = New System.Drawing.Size(423, 74)
         Me.btnExec1.TabIndex = 6
         Me.btnExec1.Text = "実行"

@@ -232,7 +232,7 @@ Public Class LogWriterUtility
         ' Files come back newest first, so the entries past the retention count are the oldest
         ' ones; nothing is deleted until the count exceeds LogRetentionNum.
         If fi.Count > MyConfig.LogRetentionNum Then
-            For i = MyConfig.LogRetentionNum To fi.Count
+            For i = MyConfig.LogRetentionNum + 1 To fi.Count
                 fi(i - 1).Delete()
             Next
         End If

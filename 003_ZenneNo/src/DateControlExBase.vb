@@ -84,7 +84,7 @@ Public Class DateControlExBase
     DefaultValue(""), _
     Browsable(True), _
     Description("自動でクリア処理が行われた場合に設定される文字です")> _
-    Public Property ClearValue() As String Implements Intfs.IControlClear.ClearValue
+    Public Property ClearValue() As String
         Set(ByVal Value As String)
             _clearValue = Value
         End Set
@@ -306,7 +306,7 @@ Public Class DateControlExBase
     Browsable(True), _
     DefaultValue(False), _
     Description("必須入力チェックを行うかを設定します。必須チェックを行う場合はTrueに設定してください。")> _
-    Public Property IsMustInput() As Boolean Implements Intfs.IInputError.IsMustInput
+    Public Property IsMustInput() As Boolean
         Set(ByVal Value As Boolean)
             _isMustInput = Value
         End Set

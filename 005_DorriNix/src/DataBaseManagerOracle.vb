@@ -70,7 +70,7 @@ Public Class DataBaseManagerOracle
     End Sub
 
     '■データベースをオープン"
-    Public Sub Open(ByVal cnnString As String)
+    Public Overloads Sub Open(ByVal cnnString As String)
 
         _connectionString = cnnString
         Open()

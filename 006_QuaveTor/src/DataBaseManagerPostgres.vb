@@ -118,7 +118,7 @@ Public Class DataBaseManagerPostgres
                 Dim subMsg As String = Me.CreateErrorSubMessage(ex)
                 ' 55P03 becomes DataAccessLockException, which lets the lock variants tell a
                 ' busy row apart from other failures.
-                Select Case ex.Code'SQLSTATEコード一覧
+                Select Case TryCast(ex, PostgresException)?.SqlState'SQLSTATEコード一覧
                     Case ErrorLockWait
                         Dim dataEx As New DataAccessLockException(ex.Message, sql, mode, Me.BindInfo, Me.BindArrayInfo, subMsg)
                         Throw (dataEx)
@@ -199,7 +199,7 @@ Public Class DataBaseManagerPostgres
                         Return execNum
                     Catch ex As NpgsqlException
                         Dim subMsg As String = Me.CreateErrorSubMessage(ex)
-                        Select Case ex.Code'SQLSTATEコード一覧
+                        Select Case TryCast(ex, PostgresException)?.SqlState'SQLSTATEコード一覧
                             Case ErrorUnique
                                 Throw New DataAccessUniqueException(ex.Message, sql, mode, Me.BindInfo, Me.BindArrayInfo, subMsg)
                             Case ErrorLockWait
@@ -219,7 +219,7 @@ Public Class DataBaseManagerPostgres
                 Return cmd.ExecuteNonQuery
             Catch ex As NpgsqlException
                 Dim subMsg As String = Me.CreateErrorSubMessage(ex)
-                Select Case ex.Code'SQLSTATEコード一覧
+                Select Case TryCast(ex, PostgresException)?.SqlState'SQLSTATEコード一覧
                     Case ErrorUnique
                         Throw New DataAccessUniqueException(ex.Message, sql, mode, Me.BindInfo, Me.BindArrayInfo, subMsg)
                     Case ErrorLockWait
@@ -383,9 +383,11 @@ Public Class DataBaseManagerPostgres
         Dim sb As New System.Text.StringBuilder
 
         ' Starts at index 1, so with zero or one error the result is an empty string.
-        For idx As Integer = 1 To ex.Errors.Count - 1
+        ' Npgsql 6 reports one error per exception, so the list holds ex alone.
+        Dim errors() As NpgsqlException = {ex}
+        For idx As Integer = 1 To errors.Length - 1
 
-            With ex.Item(idx)
+            With errors(idx)
 
                 sb.Append("エラー内容：").Append(.Message).AppendLine()
             End With

@@ -51,7 +51,7 @@ Namespace Forms
         <Description("他のコントロールのEnabledやVisibleなどの連動情報を設定します。")>
         <Category("Extend - 動作")>
         <DesignerSerializationVisibility(System.ComponentModel.DesignerSerializationVisibility.Content)> _
-        Public ReadOnly Property LinkControl() As List(Of LinkControlSetteing)
+        Public ReadOnly Property LinkControl() As List(Of LinkControlSetteing) Implements ILinkControl.LinkControl
             Get
                 ' This returns the live list. Content serialization makes the designer write out
                 ' its items rather than replace the list.
@@ -64,7 +64,7 @@ Namespace Forms
         'Enabled,Visibleプロパティ時に▲ならば連動処理(★linkControlをC/Rすること)
         '転記：ButtonExBase,LabelExBase,TextBoxExBaseの３クラスにも同じものがあるため同期すること
         '
-        Public Shadows Property Enabled As Boolean
+        Public Shadows Property Enabled As Boolean Implements ILinkControl.Enabled
             Get
                 Return MyBase.Enabled
             End Get
@@ -78,7 +78,7 @@ Namespace Forms
             End Set
         End Property
 
-        Public Shadows Property Visible As Boolean
+        Public Shadows Property Visible As Boolean Implements ILinkControl.Visible
             Get
                 Return MyBase.Visible
             End Get

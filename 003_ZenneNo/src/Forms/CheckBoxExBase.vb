@@ -39,7 +39,7 @@ Namespace Forms
         ''' Enabledプロパティが変更されたことを通知します。
         ''' </summary>
         ''' <remarks>DesinMode行うと各種設定開始位置が変更されるため</remarks>
-        Public Shadows Property Enabled() As Boolean
+        Public Shadows Property Enabled() As Boolean Implements Intfs.ILinkControl.Enabled
             Get
                 Return MyBase.Enabled
             End Get
@@ -54,7 +54,7 @@ Namespace Forms
         ''' <summary>
         ''' Visibleプロパティが変更されたことを通知します。
         ''' </summary>
-        Public Shadows Property Visible() As Boolean
+        Public Shadows Property Visible() As Boolean Implements Intfs.ILinkControl.Visible
             Get
                 Return MyBase.Visible
             End Get

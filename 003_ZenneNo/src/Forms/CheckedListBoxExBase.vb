@@ -175,7 +175,7 @@ Public Class CheckedListBoxExBase
     <System.ComponentModel.Browsable(True)> _
     <System.ComponentModel.DesignerSerializationVisibility(ComponentModel.DesignerSerializationVisibility.Content)> _
     <System.ComponentModel.Description("入力関連のコントロール全般での共通設定を行います。")> _
-    Public ReadOnly Property ControlSetting() As InputControlSetting
+    Public ReadOnly Property ControlSetting() As InputControlSetting Implements IInputControl.ControlSetting
         Get
             Return Me._myControlSetting
         End Get
@@ -249,7 +249,7 @@ Public Class CheckedListBoxExBase
     ''' <returns></returns>
     ''' <remarks></remarks>
     <System.ComponentModel.Browsable(False)> _
-    Public ReadOnly Property ErrorInfo() As ZenneNo.Errors.InputErrorInfo
+    Public ReadOnly Property ErrorInfo() As ZenneNo.Errors.InputErrorInfo Implements IInputError.ErrorInfo
         Get
             Return Me._errorInfo
         End Get
@@ -284,7 +284,7 @@ Public Class CheckedListBoxExBase
     <System.ComponentModel.Category("Extend - エラーチェック")> _
     <System.ComponentModel.Browsable(True)> _
     <System.ComponentModel.Description("コントロール独自でエラープロバイダの表示方法を指定する場合に設定する内容です。")> _
-    Public ReadOnly Property ErrorProviderSetting() As ZenneNo.Errors.InputErrorProviderSetting
+    Public ReadOnly Property ErrorProviderSetting() As ZenneNo.Errors.InputErrorProviderSetting Implements IInputError.ErrorProviderSetting
         Get
             Return Me._errorProviderSetting
         End Get
@@ -300,7 +300,7 @@ Public Class CheckedListBoxExBase
     <System.ComponentModel.Category("Extend - エラーチェック")> _
     <System.ComponentModel.DesignerSerializationVisibility(ComponentModel.DesignerSerializationVisibility.Content)> _
     <System.ComponentModel.Description("コントロールで処理するエラー処理(動作など)を指定する場合に設定する内容です。")> _
-    Public ReadOnly Property ErrorSetting() As ZenneNo.Errors.InputErrorSetting
+    Public ReadOnly Property ErrorSetting() As ZenneNo.Errors.InputErrorSetting Implements IInputError.ErrorSetting
         Get
             Return Me._errorSetting
         End Get
@@ -316,7 +316,7 @@ Public Class CheckedListBoxExBase
     <System.ComponentModel.DefaultValue(True)> _
     <System.ComponentModel.Category("Extend - 初期化")> _
     <System.ComponentModel.Description("自動でクリア処理を行う場合はTrueを設定します。")> _
-    Public Property IsControlClear() As Boolean
+    Public Property IsControlClear() As Boolean Implements IControlClear.IsControlClear
         Get
             Return Me._isControlClear
         End Get
@@ -818,7 +818,7 @@ Public Class CheckedListBoxExBase
     ''' 現在のエラー情報を消去する場合にコールします
     ''' </summary>
     ''' <remarks></remarks>
-    Private Sub ClearErrorItem()
+    Private Sub ClearErrorItem() Implements IInputError.ClearErrorItem
         ' A new instance is created instead of clearing the old one. References taken earlier from
         ' ErrorInfo keep the old messages.
         _errorInfo = New ZenneNo.Errors.InputErrorInfo()

@@ -72,7 +72,7 @@ Namespace Forms
         ''' <value></value>
         ''' <returns></returns>
         ''' <remarks></remarks>
-        Public Shadows Property Enabled() As Boolean
+        Public Shadows Property Enabled() As Boolean Implements ILinkControl.Enabled
             Get
                 Return MyBase.Enabled
             End Get
@@ -92,7 +92,7 @@ Namespace Forms
         ''' <value></value>
         ''' <returns></returns>
         ''' <remarks></remarks>
-        Public Shadows Property Visible() As Boolean
+        Public Shadows Property Visible() As Boolean Implements ILinkControl.Visible
             Get
                 Return MyBase.Visible
             End Get
@@ -412,7 +412,7 @@ Namespace Forms
             DesignerSerializationVisibilityAttribute(DesignerSerializationVisibility.Content), _
             Category("Extend - 動作"), _
             Description("入力関連のコントロール全般での共通設定を行います。")> _
-        Public ReadOnly Property ControlSetting() As InputControlSetting
+        Public ReadOnly Property ControlSetting() As InputControlSetting Implements IInputControl.ControlSetting
             Get
                 Return _myControlSetting
             End Get
@@ -598,7 +598,7 @@ Namespace Forms
         <Browsable(True), Category("Extend - エラーチェック"), _
             Description("コントロール独自でエラープロバイダの表示方法を指定する場合に設定する内容です。"), _
             DesignerSerializationVisibilityAttribute(DesignerSerializationVisibility.Content)> _
-        Public ReadOnly Property ErrorProviderSetting() As InputErrorProviderSetting
+        Public ReadOnly Property ErrorProviderSetting() As InputErrorProviderSetting Implements IInputError.ErrorProviderSetting
             Get
                 Return _errorProviderSetting
             End Get
@@ -613,7 +613,7 @@ Namespace Forms
         <Description("コントロールで処理するエラー処理(動作など)を指定する場合に設定する内容です。"), _
             DesignerSerializationVisibilityAttribute(DesignerSerializationVisibility.Content), _
             Browsable(True), Category("Extend - エラーチェック")> _
-        Public ReadOnly Property ErrorSetting() As InputErrorSetting
+        Public ReadOnly Property ErrorSetting() As InputErrorSetting Implements IInputError.ErrorSetting
             Get
                 Return _errorSetting
             End Get
@@ -681,7 +681,7 @@ Namespace Forms
         ''' <remarks></remarks>
         <Browsable(True), Category("Extend - 初期化"), DefaultValue(True), _
             Description("DropDownListが選択されている場合にBackSpaceかDeleteキーが押されたタイミングでControlClearメソッドを実行し、自動的に内容をクリアする場合はTrueを設定してください")> _
-        Public Property ClearKeyDown() As Boolean Implements IControlClear.ClearKeyDown
+        Public Property ClearKeyDown() As Boolean
             Get
                 Return _clearKeyDown
             End Get
@@ -699,7 +699,7 @@ Namespace Forms
         <Browsable(False), Category("Extend - 初期化"), _
             DefaultValue(GetType(Object), "Nothing"), _
             Description("[ ClearTypeプロパティ = UserSelect ]が選択されており、自動でクリア処理が行われた場合に設定される文字です")> _
-        Public Property ClearValue() As Object Implements IControlClear.ClearValue
+        Public Property ClearValue() As Object
             Get
                 Return _clearValue
             End Get
@@ -939,7 +939,7 @@ Namespace Forms
         ''' <param name="key"></param>
         ''' <returns></returns>
         ''' <remarks></remarks>
-        Public Function IsValueMember(key As Object) As Boolean Implements IInputControl.IsValueMember
+        Public Function IsValueMember(key As Object) As Boolean
             ' Nothing until CreateValueMember has built the lookup; every key then reports no
             ' match.
             If _findIndexValueMember Is Nothing Then Return False
@@ -952,7 +952,7 @@ Namespace Forms
         ''' <param name="key"></param>
         ''' <returns></returns>
         ''' <remarks></remarks>
-        Public Function GetValueMemberIndex(key As Object) As Integer Implements IInputControl.GetValueMemberIndex
+        Public Function GetValueMemberIndex(key As Object) As Integer
             If Not IsValueMember(key) Then Return -1
             Return _findIndexValueMember(key)
         End Function
@@ -963,7 +963,7 @@ Namespace Forms
         ''' <param name="key"></param>
         ''' <returns></returns>
         ''' <remarks></remarks>
-        Public Function GetValueMemberItem(key As Object) As Object Implements IInputControl.GetValueMemberItem
+        Public Function GetValueMemberItem(key As Object) As Object
             If Not IsValueMember(key) Then Return Nothing
             Return Me.Items(_findIndexValueMember(key))
         End Function
@@ -974,7 +974,7 @@ Namespace Forms
         ''' <param name="key"></param>
         ''' <returns></returns>
         ''' <remarks></remarks>
-        Public Function GetValueMemberDisplayMember(key As Object) As String Implements IInputControl.GetValueMemberDisplayMember
+        Public Function GetValueMemberDisplayMember(key As Object) As String
             If Not IsValueMember(key) Then Return ""
             Dim idx As Integer = _findIndexValueMember(key)
             ' DisplayMember must name a property of the item; its value is converted with CStr.
@@ -1040,7 +1040,7 @@ Namespace Forms
         <Category("Extend - 検索"), Browsable(True), _
             Description("検索動作モードを取得／設定します。"), _
             DefaultValue(GetType(ControlSearchModeList), "None")> _
-        Public Property ControlSearchMode() As ControlSearchModeList
+        Public Property ControlSearchMode() As ControlSearchModeList Implements IControlSearch.ControlSearchMode
             Get
                 Return _controlSearchMode
             End Get
@@ -1059,7 +1059,7 @@ Namespace Forms
             Category("Extend - 検索"), _
             Description("検索画面とのやり取りに使用するパラメータを設定してください。"), _
             Browsable(True)> _
-        Public ReadOnly Property EasySearchParams() As EasySearchWindowParams
+        Public ReadOnly Property EasySearchParams() As EasySearchWindowParams Implements IControlSearch.EasySearchParams
             Get
                 Return _easySearchParams
             End Get
@@ -1173,8 +1173,7 @@ Namespace Forms
         ''' <param name="e"></param>
         ''' <remarks></remarks>
         Public Sub CallSearchIconClick(ByVal sender As Object, _
-                                       ByVal e As SearchIconClickEventArgs) _
-                                        Implements IControlSearch.CallSearchIconClick
+                                       ByVal e As SearchIconClickEventArgs)
             If Not Enabled Then Exit Sub
             If Not Visible Then Exit Sub
             ' For search icons shared by several controls only the active one responds, so one

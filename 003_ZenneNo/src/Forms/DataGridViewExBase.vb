@@ -410,7 +410,7 @@ Public Class DataGridViewExBase
     <DefaultValue(True)> _
     <Description("自動でクリア処理を行う場合はTrueを設定します。ただし、エラーアイコンなどは設定に関係なくクリアします")> _
     <Browsable(True)> _
-    Public Property IsControlClear() As Boolean
+    Public Property IsControlClear() As Boolean Implements Intfs.IControlClear.IsControlClear
         Get
             Return _isControlClear
         End Get

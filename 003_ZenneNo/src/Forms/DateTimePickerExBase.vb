@@ -23,7 +23,7 @@ Namespace Forms
         ''' Shadows: only calls through this type run the setter and raise the event. Calls through
         ''' a Control reference go straight to the base.
         ''' </summary>
-        Public Shadows Property Enabled() As Boolean
+        Public Shadows Property Enabled() As Boolean Implements Intfs.ILinkControl.Enabled
             Get
                 Return MyBase.Enabled
             End Get
@@ -35,7 +35,7 @@ Namespace Forms
             End Set
         End Property
 
-        Public Shadows Property Visible() As Boolean
+        Public Shadows Property Visible() As Boolean Implements Intfs.ILinkControl.Visible
             Get
                 Return MyBase.Visible
             End Get

@@ -22,7 +22,7 @@ Public Class FlowLayoutPanelExBase
   <System.ComponentModel.Category("Extend - 動作"), System.ComponentModel.Browsable(True)> _
   <System.ComponentModel.DesignerSerializationVisibilityAttribute(System.ComponentModel.DesignerSerializationVisibility.Content)> _
   <System.ComponentModel.Description("他のコントロールのEnabledやVisibleなどの連動情報を設定します。")> _
-  Public ReadOnly Property LinkControl() As Generic.List(Of LinkControlSetteing)
+  Public ReadOnly Property LinkControl() As Generic.List(Of LinkControlSetteing) Implements ZenneNo.Intfs.ILinkControl.LinkControl
     Get
       Return _linkControl
     End Get

@@ -489,7 +489,7 @@ Public Class FormExBase
             Return
         End If
 
-        Dim sMsg As New Text.StringBuilder
+        Dim sMsg As New System.Text.StringBuilder
         sMsg.Append(dgv.CellErrorInfoList(cell).ErrorMessage.Replace("\n", ""))
         sMsg.Append("[ ").Append(dgv.ViewItemName).Append(" - ")
         sMsg.Append(dgv.Columns(cell.ColumnIndex).HeaderText).Append(" ]")
@@ -502,14 +502,14 @@ Public Class FormExBase
     ''' <param name="colIndex">対象の列インデックス</param>
     ''' <param name="rowIndex">対象の行インデックス</param>
     Public Sub MyErrorAddGridCell(ByVal dgv As DataGridViewExBase, ByVal colIndex As Integer, ByVal rowIndex As Integer)
-        MyErrorAddGridCell(dgv, dgv(colIndex, rowIndex))
+        MyErrorAddGridCell(dgv, dgv.Item(colIndex, rowIndex))
     End Sub
     ''' <summary>エラーリストにグリッドのセルのエラーを登録します</summary>
     ''' <param name="dgv">対象のグリッドコントロール</param>
     ''' <param name="colName">対象の列名</param>
     ''' <param name="rowIndex">対象の行インデックス</param>
     Public Sub MyErrorAddGridCell(ByVal dgv As DataGridViewExBase, ByVal colName As String, ByVal rowIndex As Integer)
-        MyErrorAddGridCell(dgv, dgv(colName, rowIndex))
+        MyErrorAddGridCell(dgv, dgv.Item(colName, rowIndex))
     End Sub
 
     ''' <summary>エラーリストにグリッドのセルのエラーを登録します</summary>
@@ -527,7 +527,7 @@ Public Class FormExBase
             Return
         End If
 
-        Dim sMsg As New Text.StringBuilder
+        Dim sMsg As New System.Text.StringBuilder
         sMsg.Append(dgv.RowErrorInfoList(row).ErrorMessage.Replace("\n", ""))
         sMsg.Append("[ ").Append(dgv.ViewItemName).Append(" ]")
         sMsg.Append(" (").Append(row.Index + 1).Append("行目)")
@@ -827,7 +827,7 @@ Public Class FormExBase
             Return False 'もし変更がない場合はFalseで返却
         End If
 
-        Dim sMsg As New Text.StringBuilder
+        Dim sMsg As New System.Text.StringBuilder
         Select Case msgList
             Case UserModifiedMsgList.ClearMsg
                 sMsg.Append("画面の内容が変更されています。").AppendLine()
@@ -905,7 +905,7 @@ Public Class FormExBase
     ''' <param name="iManagement">コントロール用永続化インターフェース</param>
     ''' <returns>ノードに渡すキー</returns>
     Protected Function ControlValueCreateNodeKey(ByVal iManagement As IControlValueManagement) As String
-        Dim useKey As New Text.StringBuilder
+        Dim useKey As New System.Text.StringBuilder
         Select Case iManagement.ControlValueAccessKey
             Case EnumType.ControlValueAccessKeyList.UniqueKey
                 ' The key is FormName.ControlName, for example "Form1.txtCode". This requires
@@ -1167,7 +1167,7 @@ Public Class FormExBase
     Private Sub ErrorToolTipTargetGridCellEnter(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs)
         If _suspendEnterErrorToolTip Then Return
 
-        Dim targetCell As DataGridViewCell = DirectCast(sender, DataGridViewExBase)(e.ColumnIndex, e.RowIndex)
+        Dim targetCell As DataGridViewCell = DirectCast(sender, DataGridViewExBase).Item(e.ColumnIndex, e.RowIndex)
         Dim msg As String = targetCell.ErrorText
         If msg.Length = 0 Then Return
 
@@ -1445,7 +1445,7 @@ Public Class FormExBase
             For Each btnAreaInfo In btnInfo.InputAreaSetting
                 ' A setting without a panel throws, and the message names the button.
                 If btnAreaInfo.InputAreaPanel Is Nothing Then
-                    Dim sMsg As New Text.StringBuilder
+                    Dim sMsg As New System.Text.StringBuilder
                     sMsg.Append("ButtonExBase.InputAreaSetting.InputAreaPanelにパネルコントロールが設定されていません。").AppendLine().AppendLine()
                     sMsg.Append("Name：" & btnInfo.Name).AppendLine()
                     sMsg.Append("Text：" & btnInfo.Text)

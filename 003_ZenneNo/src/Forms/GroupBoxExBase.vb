@@ -21,11 +21,11 @@ Namespace Forms
         ''' The designer writes Add calls against this existing list instead of assigning a new one,
         ''' so the field must never be replaced.
         ''' </summary>
-        <DesignerSerializationVisibility(Designer.Serialization.DesignerSerializationVisibility.Content)> _
+        <DesignerSerializationVisibility(DesignerSerializationVisibility.Content)> _
         <Browsable(True)> _
         <Category("Extend - 動作")> _
         <Description("他のコントロールのEnabledやVisibleなどの連動情報を設定します。")> _
-        Public ReadOnly Property LinkControl() As List(Of LinkControlSetteing)
+        Public ReadOnly Property LinkControl() As List(Of LinkControlSetteing) Implements ILinkControl.LinkControl
             Get
                 Return _linkControl
             End Get
@@ -47,7 +47,7 @@ Namespace Forms
         ''' Overloads hides the base property by name, so only calls through this type raise the
         ''' event; code holding a Control or GroupBox reference sets the base value silently.
         ''' </summary>
-        Public Overloads Property Enabled() As Boolean
+        Public Overloads Property Enabled() As Boolean Implements ILinkControl.Enabled
             Get
                 Return MyBase.Enabled
             End Get
@@ -58,7 +58,7 @@ Namespace Forms
             End Set
         End Property
 
-        Public Overloads Property Visible() As Boolean
+        Public Overloads Property Visible() As Boolean Implements ILinkControl.Visible
             Get
                 Return MyBase.Visible
             End Get

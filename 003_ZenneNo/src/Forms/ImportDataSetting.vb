@@ -89,7 +89,7 @@ Namespace Forms
         ''' <remarks></remarks>
         <Browsable(True)> _
         <Category("その他")> _
-        <DesignerSerializationVisibility(Designer.Serialization.DesignerSerializationVisibility.Content)> _
+        <DesignerSerializationVisibility(DesignerSerializationVisibility.Content)> _
         <Description("読み込みを行うフィールド情報を設定します。")> _
         Public ReadOnly Property Fields() As List(Of ImportDataField)
             Get
@@ -111,7 +111,7 @@ Namespace Forms
         <Browsable(True)> _
         <Category("Extend - エラーチェック")> _
         <Description("標準チェックで使用するエラーメッセージです。")> _
-        <DesignerSerializationVisibility(Designer.Serialization.DesignerSerializationVisibility.Content)> _
+        <DesignerSerializationVisibility(DesignerSerializationVisibility.Content)> _
         Public ReadOnly Property ErrorMsg() As InputErrorMessageImport
             Get
                 Return _errorMsg

@@ -139,7 +139,7 @@ Namespace Forms
         <Description("自動でクリア処理を行う場合はTrueを設定します。"), _
         DefaultValue(False), _
         Category("Extend - 初期化"), Browsable(True)> _
-        Public Property IsControlClear() As Boolean
+        Public Property IsControlClear() As Boolean Implements Intfs.IControlClear.IsControlClear
             Get
                 Return _isControlClear
             End Get

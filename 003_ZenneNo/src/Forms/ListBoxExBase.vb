@@ -65,7 +65,7 @@ Public Class ListBoxExBase
     ''' ListBoxExBase reference. It is raised on every set, even when the value does not change.
     ''' Setting it through a Control or ListBox reference raises nothing.
     ''' </summary>
-    Public Shadows Property Enabled() As Boolean
+    Public Shadows Property Enabled() As Boolean Implements ILinkControl.Enabled
         Get
             Return MyBase.Enabled
         End Get
@@ -79,7 +79,7 @@ Public Class ListBoxExBase
     ''' As with Enabled, VisibleAnyChanged is raised only through a ListBoxExBase reference, and on
     ''' every set.
     ''' </summary>
-    Public Shadows Property Visible() As Boolean
+    Public Shadows Property Visible() As Boolean Implements ILinkControl.Visible
         Get
             Return MyBase.Visible
         End Get
@@ -145,7 +145,7 @@ Public Class ListBoxExBase
     <Category("Extend - 初期化")> _
     <Browsable(True)> _
     <System.ComponentModel.DefaultValue(True)> _
-    Public Property IsControlClear() As Boolean
+    Public Property IsControlClear() As Boolean Implements IControlClear.IsControlClear
         Get
             Return _isControlClear
         End Get

@@ -78,7 +78,7 @@ Namespace Forms
         Category("Extend - 動作"), _
         Description("他のコントロールのEnabledやVisibleなどの連動情報を設定します。"), _
         DesignerSerializationVisibility(DesignerSerializationVisibility.Content)> _
-        Public ReadOnly Property LinkControl() As List(Of LinkControlSetteing)
+        Public ReadOnly Property LinkControl() As List(Of LinkControlSetteing) Implements ILinkControl.LinkControl
             Get
                 Return _linkControl
             End Get
@@ -92,7 +92,7 @@ Namespace Forms
         ''' Shadows only hides the base member. The event is raised only when Enabled is set through
         ''' this type; setting it through a Control reference raises nothing.
         ''' </summary>
-        Public Shadows Property Enabled() As Boolean
+        Public Shadows Property Enabled() As Boolean Implements ILinkControl.Enabled
             Get
                 Return MyBase.Enabled
             End Get
@@ -104,7 +104,7 @@ Namespace Forms
             End Set
         End Property
 
-        Public Shadows Property Visible As Boolean
+        Public Shadows Property Visible As Boolean Implements ILinkControl.Visible
             Get
                 Return MyBase.Visible
             End Get
@@ -290,7 +290,7 @@ Namespace Forms
          Category("Extend - 初期化"), _
          Description("自動でクリア処理が行われた場合に設定される数値です"), _
          DefaultValue(0.0F)> _
-        Public Property ClearValue() As Decimal Implements IControlClear.ClearValue
+        Public Property ClearValue() As Decimal
             Get
                 Return _clearValue
             End Get
@@ -312,7 +312,7 @@ Namespace Forms
          Description("フォーカスを取得した時にテキストを選択状態にする場合はTrueを設定してください。"), _
          DefaultValue(True), _
          Browsable(True)> _
-        Public Property IsSelectAll() As Boolean Implements IInputControl.IsSelectAll
+        Public Property IsSelectAll() As Boolean
             Get
                 Return _isSelectAll
             End Get

@@ -37,7 +37,7 @@ Namespace Forms
          ComponentModel.DesignerSerializationVisibility(ComponentModel.DesignerSerializationVisibility.Content), _
          ComponentModel.Category("Extend - 動作"), _
          ComponentModel.Description("他のコントロールのEnabledやVisibleなどの連動情報を設定します。")> _
-        Public ReadOnly Property LinkControl() As List(Of LinkControlSetteing)
+        Public ReadOnly Property LinkControl() As List(Of LinkControlSetteing) Implements ILinkControl.LinkControl
             Get
                 ' Returns the live list with no setter; the designer serializes its items as
                 ' content, so callers add to it rather than replace it.
@@ -48,7 +48,7 @@ Namespace Forms
         ''' <summary>
         ''' Enabled設定（変更を通知する）
         ''' </summary>
-        Public Shadows Property Enabled() As Boolean
+        Public Shadows Property Enabled() As Boolean Implements ILinkControl.Enabled
             Get
                 Return MyBase.Enabled
             End Get
@@ -64,7 +64,7 @@ Namespace Forms
         ''' <summary>
         ''' Visible設定（変更を通知する）
         ''' </summary>
-        Public Shadows Property Visible() As Boolean
+        Public Shadows Property Visible() As Boolean Implements ILinkControl.Visible
             Get
                 Return MyBase.Visible
             End Get

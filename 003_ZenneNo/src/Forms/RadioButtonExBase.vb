@@ -39,7 +39,7 @@ Namespace Forms
         ''' Overloads hides the base property instead of overriding it. Setting Enabled through a
         ''' Control or RadioButton reference skips the notification below.
         ''' </summary>
-        Public Overloads Property Enabled() As Boolean
+        Public Overloads Property Enabled() As Boolean Implements ILinkControl.Enabled
             Get
                 Return MyBase.Enabled
             End Get
@@ -68,7 +68,7 @@ Namespace Forms
         ''' This shadows Visible in the same way, so only assignments through this type raise a
         ''' notification.
         ''' </summary>
-        Public Overloads Property Visible() As Boolean
+        Public Overloads Property Visible() As Boolean Implements ILinkControl.Visible
             Get
                 Return MyBase.Visible
             End Get
@@ -191,7 +191,7 @@ Namespace Forms
          System.ComponentModel.DefaultValue(False), _
          System.ComponentModel.Category("Extend - 初期化"), _
          System.ComponentModel.Description("自動でクリア処理を行う場合はTrueを設定します。")> _
-        Public Property IsControlClear() As Boolean
+        Public Property IsControlClear() As Boolean Implements IControlClear.IsControlClear
             Get
                 Return _isControlClear
             End Get

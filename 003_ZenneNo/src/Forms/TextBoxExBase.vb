@@ -295,7 +295,7 @@ Namespace Forms
             <DefaultValue(False)> _
             <DesignerSerializationVisibility(DesignerSerializationVisibility.Content)> _
             <Description("入力関連のコントロール全般での共通設定を行います。")> _
-            Public ReadOnly Property ControlSetting() As InputControlSetting
+            Public ReadOnly Property ControlSetting() As InputControlSetting Implements Intfs.IInputControl.ControlSetting
             Get
                 Return _myControlSetting
             End Get
@@ -390,7 +390,7 @@ Namespace Forms
             <Browsable(True)> _
         <DefaultValue(False)> _
             <Description("必須入力チェックを行うかを設定します。必須チェックを行う場合はTrueに設定してください。")> _
-            Public Property IsMustInput() As Boolean Implements Intfs.IInputError.IsMustInput
+            Public Property IsMustInput() As Boolean
             Get
                 Return _isMustInput
             End Get
@@ -475,7 +475,7 @@ Namespace Forms
             <Browsable(True)> _
             <DefaultValue(True)> _
             <Description("自動でクリア処理を行う場合はTrueを設定します。")> _
-            Public Property IsControlClear() As Boolean
+            Public Property IsControlClear() As Boolean Implements Intfs.IControlClear.IsControlClear
             Get
                 Return _isControlClear
             End Get
@@ -547,7 +547,7 @@ Namespace Forms
              <Browsable(True)> _
              <DefaultValue(GetType(ControlSearchModeList), "None")> _
              <Description("検索動作モードを取得／設定します。")> _
-        Public Property ControlSearchMode() As ControlSearchModeList
+        Public Property ControlSearchMode() As ControlSearchModeList Implements Intfs.IControlSearch.ControlSearchMode
             Get
                 Return _controlSearchMode
             End Get
@@ -561,7 +561,7 @@ Namespace Forms
              <Browsable(True)> _
              <DesignerSerializationVisibility(DesignerSerializationVisibility.Content)> _
              <Description("検索画面とのやり取りに使用するパラメータを設定してください。")> _
-        Public ReadOnly Property EasySearchParams() As EasySearchWindowParams
+        Public ReadOnly Property EasySearchParams() As EasySearchWindowParams Implements Intfs.IControlSearch.EasySearchParams
             Get
                 Return _easySearchParams
             End Get

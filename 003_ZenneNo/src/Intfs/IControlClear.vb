@@ -15,5 +15,8 @@ Public Interface IControlClear
     ''' </summary>
     Sub ControlClear()
 
+    ''' <summary>ControlClearでクリアする対象かどうか</summary>
+    Property IsControlClear() As Boolean
+
 End Interface
 End Namespace

@@ -5,5 +5,7 @@ Namespace EnumType
         Tate
         ''' <summary>横向き。</summary>
         Yoko
+        ''' <summary>縦向き（Tate の別名）。</summary>
+        DMORIENT_PORTRAIT = Tate
     End Enum
 End Namespace

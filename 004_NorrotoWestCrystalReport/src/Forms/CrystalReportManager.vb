@@ -170,6 +170,14 @@ Namespace Forms
       LocalApplicationData
       ''' <summary>自身のプログラムが置かれているフォルダを指定する場合を選択します</summary>
       MyProgram
+      ''' <summary>Normal の別名</summary>
+      CustomAbsolute = Normal
+      ''' <summary>ApplicationData の別名</summary>
+      SpecialFolderApplicationData = ApplicationData
+      ''' <summary>LocalApplicationData の別名</summary>
+      SpecialFolderLocalApplicationData = LocalApplicationData
+      ''' <summary>MyProgram の別名</summary>
+      ApplicationStartUpPath = MyProgram
     End Enum
 
     <ComponentModel.Category("Extend - 保存設定")> _
@@ -432,7 +440,7 @@ Namespace Forms
 
     ''' <summary>印刷設定ダイアログを表示する</summary>
     ''' <remarks></remarks>
-    Public Function ShowPrintDialog() As Boolean
+    Public Function ShowPrintDialog() As Boolean Implements IPrintOrderDialogMngArgs.ShowPrintDialog
       If Not CheckAccessKey() Then
         Return False
       End If

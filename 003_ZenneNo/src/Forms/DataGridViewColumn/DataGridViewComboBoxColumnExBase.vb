@@ -59,7 +59,7 @@ Public Class DataGridViewComboBoxColumnExBase
     <System.ComponentModel.Description("Enterキー押下時のセルTabStop情報を設定します。")> _
     <System.ComponentModel.DefaultValue(True)> _
     <System.ComponentModel.Category("Extend - 動作")> _
-    Public Property CellTabStop As Boolean
+    Public Property CellTabStop As Boolean Implements IInputGridColumn.CellTabStop
         Get
             Return _cellTabStop
         End Get
@@ -83,7 +83,7 @@ Public Class DataGridViewComboBoxColumnExBase
     <System.ComponentModel.Description("このセルに入力された内容に連動するテキストスタイルが設定されている列の名前を取得／設定します。")> _
     <System.ComponentModel.DefaultValue("")> _
     <System.ComponentModel.Category("Extend - 動作")> _
-    Public Property LinkTextColumnName() As String Implements IGridItemLink.LinkTextColumnName
+    Public Property LinkTextColumnName() As String
         Get
             Return _linkTextColumnName
         End Get
@@ -169,7 +169,7 @@ Public Class DataGridViewComboBoxColumnExBase
     <System.ComponentModel.Category("Extend - エラーチェック")> _
     <System.ComponentModel.Description("必須選択チェックを行うかを設定します。必須チェックを行う場合はTrueに設定してください。")> _
     <System.ComponentModel.DefaultValue(True)> _
-    Public Property IsMustSelect() As Boolean Implements IInputGridColumn.IsMustSelect
+    Public Property IsMustSelect() As Boolean
         Get
             Return _isMustSelect
         End Get
@@ -330,7 +330,7 @@ Public Class DataGridViewComboBoxColumnExBase
     <System.ComponentModel.Category("Extend - 検索")> _
     <System.ComponentModel.Description("検索動作モードを取得／設定します。")> _
     <System.ComponentModel.DefaultValue(GetType(ControlSearchModeList), "None")> _
-    Public Property ControlSearchMode As ControlSearchModeList
+    Public Property ControlSearchMode As ControlSearchModeList Implements IControlSearch.ControlSearchMode
         Get
             Return _controlSearchMode
         End Get
@@ -368,7 +368,7 @@ Public Class DataGridViewComboBoxColumnExBase
     ''' <value></value>
     ''' <remarks></remarks>
     <System.ComponentModel.Browsable(False)> _
-    Protected WriteOnly Property SetEasySearchParams() As EasySearchWindowParams Implements IControlSearch.SetEasySearchParams
+    Protected WriteOnly Property SetEasySearchParams() As EasySearchWindowParams
         Set(value As EasySearchWindowParams)
             _easySearchParams = value
         End Set
@@ -400,7 +400,7 @@ Public Class DataGridViewComboBoxColumnExBase
     ''' <param name="value"></param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Function IsEmptyValue(ByVal value As Object) As Boolean
+    Public Function IsEmptyValue(ByVal value As Object) As Boolean Implements IDeleteEmptyRows.IsEmptyValue
         ' A column not used for the judgement always counts as empty, so it never keeps a row from
         ' being deleted.
         If Not (IsJudgeDeleteEmptyRows) Then
@@ -508,7 +508,7 @@ Public Class DataGridViewComboBoxColumnExBase
 
                                     ' Rebuilding the row can move the current cell, so it is put
                                     ' back at the address saved before the write.
-                                    dgv.CurrentCell = dgv(ca.X, ca.Y)
+                                    dgv.CurrentCell = dgv.Item(ca.X, ca.Y)
                                 Finally
                                     dgv.AllowUserToAddRows = True
                                 End Try
@@ -569,7 +569,7 @@ Public Class DataGridViewComboBoxColumnExBase
                                 dgv.EndEdit()
                                 dgv.OnDefaultValuesNeededForce(ca.Y)
 
-                                dgv.CurrentCell = dgv(ca.X, ca.Y)
+                                dgv.CurrentCell = dgv.Item(ca.X, ca.Y)
                             Finally
                                 dgv.AllowUserToAddRows = True
                             End Try

@@ -99,19 +99,19 @@ Namespace Forms.DataGridViewColumn
         ''' 検索ボタンが押されて処理開始前に発生します
         ''' </summary>
         ''' <remarks></remarks>
-        Private Event ControlSearching(ByVal sender As Object, ByVal e As ColumnControlSearchingEventArgs) Implements IControlSearch.ControlSearching
+        Private Event ControlSearching As IControlSearch.ControlSearchingEventHandler Implements IControlSearch.ControlSearching
 
         ''' <summary>
         ''' 検索ボタンが押されて処理正常終了後に発生します
         ''' </summary>
         ''' <remarks></remarks>
-        Private Event ControlSearched(ByVal sender As Object, ByVal e As ColumnControlSearchedEventArgs) Implements IControlSearch.ControlSearched
+        Private Event ControlSearched As IControlSearch.ControlSearchedEventHandler Implements IControlSearch.ControlSearched
 
         ''' <summary>
         ''' 検索処理を始める場合に発生します
         ''' </summary>
         ''' <remarks>検索処理を開始してもよい場合はe.Cancel=falseとしてください</remarks>
-        Private Event UserControlSearch(ByVal sender As Object, ByVal e As ColumnUserControlSearchEventArgs) Implements IControlSearch.UserControlSearch
+        Private Event UserControlSearch As IControlSearch.UserControlSearchEventHandler Implements IControlSearch.UserControlSearch
 #End Region
 
 #Region "Property"
@@ -206,7 +206,7 @@ Namespace Forms.DataGridViewColumn
             <System.ComponentModel.Browsable(True)> _
             <System.ComponentModel.Description("このセルに入力された内容に連動するコンボスタイルが設定されている列の名前を取得／設定します。")> _
             <System.ComponentModel.DefaultValue("")> _
-            Public Property LinkComboColumnName() As String Implements IInputGridColumn.LinkComboColumnName
+            Public Property LinkComboColumnName() As String
             Get
                 Return _linkComboColumnName
             End Get
@@ -224,7 +224,7 @@ Namespace Forms.DataGridViewColumn
             <System.ComponentModel.Browsable(True)> _
             <System.ComponentModel.Description("Enterキー押下時のセルTabStop情報を設定します。")> _
             <System.ComponentModel.DefaultValue(True)> _
-            Public Property CellTabStop() As Boolean
+            Public Property CellTabStop() As Boolean Implements IInputGridColumn.CellTabStop
             Get
                 Return _cellTabStop
             End Get
@@ -295,7 +295,7 @@ Namespace Forms.DataGridViewColumn
             <System.ComponentModel.Browsable(True)> _
             <System.ComponentModel.DefaultValue(0)> _
             <System.ComponentModel.Description("最小入力桁数を設定します。")> _
-            Public Property MinInputLength() As Int32 Implements IInputGridColumn.MinInputLength
+            Public Property MinInputLength() As Int32
             Get
                 Return _minInputLength
             End Get
@@ -313,7 +313,7 @@ Namespace Forms.DataGridViewColumn
             <System.ComponentModel.Browsable(True)> _
             <System.ComponentModel.DefaultValue(False)> _
             <System.ComponentModel.Description("最大桁数が入力された場合に自動的に移動する場合はTrueを設定してください。")> _
-            Public Property IsMaxLengthAutoMove() As Boolean Implements IInputGridColumn.IsMaxLengthAutoMove
+            Public Property IsMaxLengthAutoMove() As Boolean
             Get
                 Return _isMaxLengthAutoMove
             End Get
@@ -427,7 +427,7 @@ Namespace Forms.DataGridViewColumn
             <System.ComponentModel.Browsable(True)> _
             <System.ComponentModel.DefaultValue(False)> _
             <System.ComponentModel.Description("必須入力チェックを行うかを設定します。必須チェックを行う場合はTrueに設定してください。")> _
-            Public Property IsMustInput() As Boolean Implements IInputGridColumn.IsMustInput
+            Public Property IsMustInput() As Boolean
             Get
                 Return _isMustInput
             End Get
@@ -445,7 +445,7 @@ Namespace Forms.DataGridViewColumn
             <System.ComponentModel.Browsable(True)> _
             <System.ComponentModel.DefaultValue("")> _
             <System.ComponentModel.Description("入力可能な最小値を設定します。未入力の場合は最小値なしとみなします。また、[ ErrorCheckType = Numeric ]とされている場合は数値として比較を行います。")> _
-            Public Property RangeMinValue() As String Implements IInputGridColumn.RangeMinValue
+            Public Property RangeMinValue() As String
             Get
                 Return _rangeMinValue
             End Get
@@ -463,7 +463,7 @@ Namespace Forms.DataGridViewColumn
             <System.ComponentModel.Browsable(True)> _
             <System.ComponentModel.DefaultValue("")> _
             <System.ComponentModel.Description("入力可能な最大値を設定します。未入力の場合は最大値なしとみなします。また、[ ErrorCheckType = Numeric ]とされている場合は数値として比較を行います。")> _
-            Public Property RangeMaxValue() As String Implements IInputGridColumn.RangeMaxValue
+            Public Property RangeMaxValue() As String
             Get
                 Return _rangeMaxValue
             End Get
@@ -502,7 +502,7 @@ Namespace Forms.DataGridViewColumn
         <System.ComponentModel.DefaultValue(False)> _
          <System.ComponentModel.Category("Extend - エラーチェック")> _
          <System.ComponentModel.Description("ユニークな値の入力を行うか設定します。Trueを設定するとこの列で何か入力があり、その入力が他の行で入力された値と同じならエラーとします。また、このエラーチェックはユーザーが入力したタイミングだけでチェックを行うので[ DataGrivView.IsDupeInput ]プロパティで同様のチェックを設定する必要があります。")> _
-         Public Property IsUniqueInput() As Boolean Implements IInputGridColumn.IsUniqueInput
+         Public Property IsUniqueInput() As Boolean
             Get
                 Return _isUniqueInput
             End Get
@@ -648,7 +648,7 @@ Namespace Forms.DataGridViewColumn
         ''' </summary>
         ''' <returns></returns>
         ''' <remarks></remarks>
-        Public Function IsMustLinkExcute() As Boolean
+        Public Function IsMustLinkExcute() As Boolean Implements IGridItemLink.IsMustLinkExcute
             ' Any non-empty name counts, even one that matches no column in the grid.
             If Me._linkComboColumnName = "" Then
                 Return False
