@@ -1,26 +1,29 @@
 #!/usr/bin/env bash
 # Builds Smartcat.sln and runs the tests under Mono and Xvfb on a clean clone.
-# Installs what a new Debian machine lacks, prints "N passed, N failed" from xunit's XML result
+# Installs what a new Debian machine lacks (stubs/prepare.sh), starts the database stand-in, prints "N passed, N failed" from xunit's XML result
 # and exits non-zero on a build error or a failed test.
 set -u
 cd "$(dirname "$0")"
 root=$(pwd)
 
-need=()
-command -v mono >/dev/null || need+=(mono-complete)
-command -v xvfb-run >/dev/null || need+=(xvfb xauth)
-if [ ${#need[@]} -gt 0 ]; then
-  apt-get update -q && DEBIAN_FRONTEND=noninteractive apt-get install -y -q "${need[@]}" || exit 1
-fi
+stubs/prepare.sh || exit 1
 
 dotnet build Smartcat.sln -c Release -nologo -v q || exit 1
+out=tests/Smartcat.Tests/bin/Release/net48
+stubs/unlha32/build.sh "$out" >/dev/null || exit 1
+
+# the SmartCat database stand-in, fresh for the tests, stopped by pid at the end
+export SMARTCAT_DB_DIR=/tmp/smartcat-db-test
+SMARTCAT_DB_RESET=1 stubs/smartcat-db/start.sh >/dev/null || exit 1
+trap 'stubs/smartcat-db/stop.sh 2>/dev/null' EXIT
+export PATH="$root/stubs/bin:$PATH"
 
 packages=$(dotnet nuget locals global-packages -l | sed 's/^global-packages: *//')
 runner="$packages/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe"
 results="$root/results.xml"
 rm -f "$results"
 export MONO_IOMAP=all
-xvfb-run -a -s "-screen 0 1280x1024x24" mono "$runner" tests/Smartcat.Tests/bin/Release/net48/Smartcat.Tests.dll -nologo -noshadow -xml "$results"
+xvfb-run -a -s "-screen 0 1280x1024x24" mono "$runner" "$out/Smartcat.Tests.dll" -nologo -noshadow -xml "$results"
 rc=$?
 
 [ -f "$results" ] || { echo "0 passed, 1 failed"; exit 1; }

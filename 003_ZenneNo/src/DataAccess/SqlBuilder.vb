@@ -9,7 +9,9 @@ Namespace DataAccess
 ''' </summary>
 Public Class SqlBuilder
 
-    ''' <summary>Single modes bind one row; array modes bind one value per entity and row.</summary>
+    ''' <summary>
+    ''' Single modes bind one row; array modes, which come after them, bind one row per entity.
+    ''' </summary>
     Public Enum EasyRegisterModeList
         BindInsert
         BindUpdate

@@ -10,11 +10,11 @@ Namespace Exceptions
         ''' <param name="message">データベースのエラーメッセージ</param>
         ''' <param name="sql">実行したSQL</param>
         ''' <param name="mode">実行モード</param>
-        ''' <param name="bindInfo">単一バインドの一覧（SqlBindInfo）</param>
-        ''' <param name="bindArrayInfo">配列バインドの一覧（Valuesで SqlBindArrayInfo を返すもの）</param>
+        ''' <param name="bindInfo">単一バインドの一覧</param>
+        ''' <param name="bindArrayInfo">配列バインドの一覧</param>
         ''' <param name="subMessage">補足のエラーメッセージ。空でなければメッセージの後に続けます。</param>
         Public Sub New(ByVal message As String, ByVal sql As String, ByVal mode As EnumType.DbExecuteMode, _
-                       ByVal bindInfo As IEnumerable, ByVal bindArrayInfo As Object, ByVal subMessage As String)
+                       ByVal bindInfo As IEnumerable(Of DataAccess.SqlBindInfo), ByVal bindArrayInfo As IDictionary(Of String, DataAccess.SqlBindArrayInfo), ByVal subMessage As String)
             MyBase.New(If(String.IsNullOrEmpty(subMessage), message, message & vbCrLf & subMessage), True)
 
             Dim sb As New System.Text.StringBuilder
@@ -24,12 +24,12 @@ Namespace Exceptions
             Select Case mode
                 Case EnumType.DbExecuteMode.modeSingle
                     sb.AppendLine("[ バインド値 ]")
-                    For Each info As Object In bindInfo
+                    For Each info As DataAccess.SqlBindInfo In bindInfo
                         sb.Append(info.BindParamName).Append(" = ").Append(info.BindParamValue).AppendLine()
                     Next
                 Case EnumType.DbExecuteMode.modeArray
                     sb.AppendLine("[ バインド値 ]")
-                    For Each info As Object In bindArrayInfo.Values
+                    For Each info As DataAccess.SqlBindArrayInfo In bindArrayInfo.Values
                         sb.Append(info.BindParamName).Append(" =")
                         For Each value As Object In info.BindParamValue
                             sb.Append(" ").Append(value)

@@ -1992,6 +1992,8 @@ Namespace Forms
             MustSelectIndex = 1
             MustInputText = 2
             TopIndexError = 3
+            ''' <summary>入力必須(MustInputTextと同じ値で、同じ必須入力チェックを行う)</summary>
+            NotNull = MustInputText
         End Enum
 #End Region
 

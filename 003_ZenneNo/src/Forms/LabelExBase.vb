@@ -34,6 +34,10 @@ Namespace Forms
             CircleRectBWithMarkB
             BevelRect
             RoundRect
+            ''' <summary>角丸四角のパターン(RoundRectと同じ描画)</summary>
+            PatternA
+            ''' <summary>タイトルラベル用(CircleRectと同じ描画)</summary>
+            Style_Title
         End Enum
 
         ''' <summary>
@@ -43,6 +47,10 @@ Namespace Forms
         Public Enum LabelFillModeList
             Normal
             WebGradation
+            ''' <summary>BackColorA→Bの左右方向のグラデーションで塗り潰し、枠はNormalと同じ</summary>
+            HorizonGradation
+            ''' <summary>BackColorAの単色で塗り潰して枠を描画(Normalと同じ描画)</summary>
+            BorderFill
         End Enum
 
         ''' <summary>
@@ -600,7 +608,7 @@ Namespace Forms
                 MyBase.OnPaint(e)
             Else
                 Select Case _labelStyle
-                    Case LabelStyleList.CircleRect
+                    Case LabelStyleList.CircleRect, LabelStyleList.Style_Title
                         DoPaintCircleRect(e, False)
                     Case LabelStyleList.CircleRectWithMark
                         DoPaintCircleRect(e, True)
@@ -618,7 +626,7 @@ Namespace Forms
                         DoPaintCircleRectB(e, True, True)
                     Case LabelStyleList.BevelRect
                         DoPaintBevelRect(e)
-                    Case LabelStyleList.RoundRect
+                    Case LabelStyleList.RoundRect, LabelStyleList.PatternA
                         DoPaintRoundRect(e)
                 End Select
             End If
@@ -745,7 +753,23 @@ Namespace Forms
             If Not Me.Enabled AndAlso _labelFillMode = LabelFillModeList.WebGradation Then
                 res = LabelFillModeList.Normal
             End If
+            ' Both are drawn by the Normal branches: BorderFill is exactly the solid fill with its
+            ' border, and HorizonGradation differs only in the brush from CreateFillBrush.
+            If _labelFillMode = LabelFillModeList.HorizonGradation OrElse _labelFillMode = LabelFillModeList.BorderFill Then
+                res = LabelFillModeList.Normal
+            End If
             Return res
+        End Function
+
+        ''' <summary>
+        ''' Normal描画の塗り潰しブラシ(HorizonGradationは左から右へBackColorA→Bのグラデーション)
+        ''' </summary>
+        Private Function CreateFillBrush(ByVal ps As GraphicsPath, ByVal mpw As MyPaintWorks) As Brush
+            ' A disabled label keeps the solid grey of the Normal branches, as WebGradation does.
+            If Me.Enabled AndAlso _labelFillMode = LabelFillModeList.HorizonGradation Then
+                Return New LinearGradientBrush(ps.GetBounds, mpw.BackColorA, mpw.BackColorB, LinearGradientMode.Horizontal)
+            End If
+            Return New SolidBrush(mpw.BackColorA)
         End Function
 
         ''' <summary>
@@ -822,7 +846,7 @@ Namespace Forms
                         mpw.ForeColorA = Color.Gray
                     End If
                     Dim ps = SharedGraphics.CreatePathCircleRectL(dRect)
-                    Using b As New SolidBrush(mpw.BackColorA)
+                    Using b As Brush = CreateFillBrush(ps, mpw)
                         e.Graphics.FillPath(b, ps)
                     End Using
                     ' This is the same as PatternBorderSizeA >= 1. Thinner values draw no border,
@@ -910,7 +934,7 @@ Namespace Forms
                         mpw.ForeColorA = Color.Gray
                     End If
                     Dim ps = SharedGraphics.CreatePathCircleRectR(dRect)
-                    Using b As New SolidBrush(mpw.BackColorA)
+                    Using b As Brush = CreateFillBrush(ps, mpw)
                         e.Graphics.FillPath(b, ps)
                     End Using
                     If PatternBorderSizeA - 1 >= 0 Then
@@ -981,7 +1005,7 @@ Namespace Forms
                         mpw.ForeColorA = Color.Gray
                     End If
                     Dim ps = SharedGraphics.CreatePathCircleRectLR(dRect)
-                    Using b As New SolidBrush(mpw.BackColorA)
+                    Using b As Brush = CreateFillBrush(ps, mpw)
                         e.Graphics.FillPath(b, ps)
                     End Using
                     If PatternBorderSizeA - 1 >= 0 Then
@@ -1056,7 +1080,7 @@ Namespace Forms
                     End If
                     Dim ps = SharedGraphics.CreatePathBevelRect(dRect, _
                                                                 Me.PatternCornerSizeA)
-                    Using b As New SolidBrush(mpw.BackColorA)
+                    Using b As Brush = CreateFillBrush(ps, mpw)
                         e.Graphics.FillPath(b, ps)
                     End Using
                     If PatternBorderSizeA - 1 >= 0 Then
@@ -1110,7 +1134,7 @@ Namespace Forms
                     ' This passes twice the property, so the default 4 becomes 8. The bevel style
                     ' passes the property unchanged.
                     Dim ps = SharedGraphics.CreatePathRoundRect(dRect, Me.PatternCornerSizeA * 2)
-                    Using b As New SolidBrush(mpw.BackColorA)
+                    Using b As Brush = CreateFillBrush(ps, mpw)
                         e.Graphics.FillPath(b, ps)
                     End Using
                     If PatternBorderSizeA - 1 >= 0 Then

@@ -162,6 +162,36 @@ Public Partial Class SameToolTip
     End Sub
 
     ''' <summary>
+    ''' 吹き出しコントロールを表示します
+    ''' </summary>
+    ''' <param name="text">吹き出し表示文字列</param>
+    ''' <param name="ctl">吹き出し対象のコントロール</param>
+    ''' <param name="cell">吹き出し対象のセル(ctlのDataGridViewのセル。Nothingの場合はコントロール自体)</param>
+    Public Sub ShowPopup(ByVal text As String, ByVal ctl As System.Windows.Forms.Control, ByVal cell As DataGridViewCell)
+        ' There is nothing to show before ShowInit has run.
+        If _ownerForm Is Nothing Then Return
+
+        _drawText = text
+        _trgControl = ctl
+        _trgCell = cell
+
+        ' The target's screen position and size; Paint places the balloon beside them.
+        Dim pos As Point = Point.Empty
+        CreatePointToFrom(ctl, pos)
+        _drawControlSize = ctl.Size
+        If cell IsNot Nothing Then
+            ' The cell rectangle is relative to the grid, so it is added to the grid's position.
+            Dim cellRect As Rectangle = cell.DataGridView.GetCellDisplayRectangle(cell.ColumnIndex, cell.RowIndex, False)
+            pos.Offset(cellRect.Location)
+            _drawControlSize = cellRect.Size
+        End If
+        _drawControlPos = pos
+
+        _isShowPopup = True
+        _popupForm.Refresh()
+    End Sub
+
+    ''' <summary>
     ''' 吹き出しコントロールを非表示にします
     ''' </summary>
     Public Sub PopupHide()

@@ -27,6 +27,8 @@ Namespace Forms
         Public Enum AutoFormatList
             ''' <summary>自動書式なし</summary>
             None = 0
+            ''' <summary>自動書式なし(Noneと同じ値)</summary>
+            OFF = None
             ''' <summary>半角数字</summary>
             Numeric = 1
             ''' <summary>半角数字／0サプレス</summary>

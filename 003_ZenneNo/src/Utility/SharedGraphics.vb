@@ -399,6 +399,150 @@ Namespace Utility
 
         End Function
 
+        ''' <summary>右半分が丸められた四角を作成する</summary>
+        ''' <param name="drawRect">描画座標</param>
+        ''' <returns>描画座標配列</returns>
+        ''' <remarks>共通処理</remarks>
+        Public Shared Function CreatePathCircleRectR(ByVal drawRect As System.Drawing.RectangleF) As Drawing2D.GraphicsPath
+
+            ' The mirror of CreatePathCircleRectL, with the right semicircle placed as in
+            ' CreatePathCircleRectLR.
+            Dim gp As New Drawing2D.GraphicsPath
+
+            gp.AddLine(drawRect.X, drawRect.Y, drawRect.X + drawRect.Width - drawRect.Height, drawRect.Y)
+
+            '右半分を丸くする
+            gp.AddArc(drawRect.X + drawRect.Width - drawRect.Height, drawRect.Y, drawRect.Height - drawRect.X, drawRect.Height - drawRect.X, 270, 180)
+
+            gp.AddLine(drawRect.X + drawRect.Width - drawRect.Height, drawRect.Height, drawRect.X, drawRect.Height)
+
+            gp.AddLine(drawRect.X, drawRect.Height, drawRect.X, drawRect.Y)
+            gp.CloseFigure()
+
+            Return gp
+
+        End Function
+
+        ' The half-height variants below take the top or bottom half of the shape. A half's
+        ' corner is a quarter of the full-height circle, so its arc box is twice the half's
+        ' height. As in CreatePathRoundRectForTop/ForBottom, the top figure runs from the
+        ' bottom-left to the bottom-right and the bottom figure from the top-right to the top-left;
+        ' isClose adds the remaining straight edge.
+
+        ''' <summary>左半分が丸められた四角の上部を作成する</summary>
+        Public Shared Function CreatePathCircleRectLForTop(ByVal drawRect As System.Drawing.RectangleF, ByVal isClose As Boolean) As Drawing2D.GraphicsPath
+            Dim gp As New Drawing2D.GraphicsPath
+            Dim cnSize As Single = drawRect.Height * 2
+
+            '左上角
+            gp.AddArc(drawRect.X, drawRect.Y, cnSize, cnSize, 180, 90)
+            '上部ライン
+            gp.AddLine(drawRect.X + drawRect.Height, drawRect.Y, drawRect.Width, drawRect.Y)
+            '右ライン
+            gp.AddLine(drawRect.Width, drawRect.Y, drawRect.Width, drawRect.Y + drawRect.Height)
+
+            If isClose Then
+                gp.CloseFigure()
+            End If
+
+            Return gp
+        End Function
+
+        ''' <summary>左半分が丸められた四角の下部を作成する</summary>
+        Public Shared Function CreatePathCircleRectLForBottom(ByVal drawRect As System.Drawing.RectangleF, ByVal isClose As Boolean) As Drawing2D.GraphicsPath
+            Dim gp As New Drawing2D.GraphicsPath
+            Dim cnSize As Single = drawRect.Height * 2
+
+            '右ライン
+            gp.AddLine(drawRect.Width, drawRect.Y, drawRect.Width, drawRect.Y + drawRect.Height)
+            '下部ライン
+            gp.AddLine(drawRect.Width, drawRect.Y + drawRect.Height, drawRect.X + drawRect.Height, drawRect.Y + drawRect.Height)
+            '左下角
+            gp.AddArc(drawRect.X, drawRect.Y + drawRect.Height - cnSize, cnSize, cnSize, 90, 90)
+
+            If isClose Then
+                gp.CloseFigure()
+            End If
+
+            Return gp
+        End Function
+
+        ''' <summary>右半分が丸められた四角の上部を作成する</summary>
+        Public Shared Function CreatePathCircleRectRForTop(ByVal drawRect As System.Drawing.RectangleF, ByVal isClose As Boolean) As Drawing2D.GraphicsPath
+            Dim gp As New Drawing2D.GraphicsPath
+            Dim cnSize As Single = drawRect.Height * 2
+
+            '左ライン
+            gp.AddLine(drawRect.X, drawRect.Y + drawRect.Height, drawRect.X, drawRect.Y)
+            '上部ライン
+            gp.AddLine(drawRect.X, drawRect.Y, drawRect.Width - drawRect.Height, drawRect.Y)
+            '右上角
+            gp.AddArc(drawRect.Width - cnSize, drawRect.Y, cnSize, cnSize, 270, 90)
+
+            If isClose Then
+                gp.CloseFigure()
+            End If
+
+            Return gp
+        End Function
+
+        ''' <summary>右半分が丸められた四角の下部を作成する</summary>
+        Public Shared Function CreatePathCircleRectRForBottom(ByVal drawRect As System.Drawing.RectangleF, ByVal isClose As Boolean) As Drawing2D.GraphicsPath
+            Dim gp As New Drawing2D.GraphicsPath
+            Dim cnSize As Single = drawRect.Height * 2
+
+            '右下角
+            gp.AddArc(drawRect.Width - cnSize, drawRect.Y + drawRect.Height - cnSize, cnSize, cnSize, 0, 90)
+            '下部ライン
+            gp.AddLine(drawRect.Width - drawRect.Height, drawRect.Y + drawRect.Height, drawRect.X, drawRect.Y + drawRect.Height)
+            '左ライン
+            gp.AddLine(drawRect.X, drawRect.Y + drawRect.Height, drawRect.X, drawRect.Y)
+
+            If isClose Then
+                gp.CloseFigure()
+            End If
+
+            Return gp
+        End Function
+
+        ''' <summary>左右が円の四角の上部を作成する</summary>
+        Public Shared Function CreatePathCircleRectLRForTop(ByVal drawRect As System.Drawing.RectangleF, ByVal isClose As Boolean) As Drawing2D.GraphicsPath
+            Dim gp As New Drawing2D.GraphicsPath
+            Dim cnSize As Single = drawRect.Height * 2
+
+            '左上角
+            gp.AddArc(drawRect.X, drawRect.Y, cnSize, cnSize, 180, 90)
+            '上部ライン
+            gp.AddLine(drawRect.X + drawRect.Height, drawRect.Y, drawRect.Width - drawRect.Height, drawRect.Y)
+            '右上角
+            gp.AddArc(drawRect.Width - cnSize, drawRect.Y, cnSize, cnSize, 270, 90)
+
+            If isClose Then
+                gp.CloseFigure()
+            End If
+
+            Return gp
+        End Function
+
+        ''' <summary>左右が円の四角の下部を作成する</summary>
+        Public Shared Function CreatePathCircleRectLRForBottom(ByVal drawRect As System.Drawing.RectangleF, ByVal isClose As Boolean) As Drawing2D.GraphicsPath
+            Dim gp As New Drawing2D.GraphicsPath
+            Dim cnSize As Single = drawRect.Height * 2
+
+            '右下角
+            gp.AddArc(drawRect.Width - cnSize, drawRect.Y + drawRect.Height - cnSize, cnSize, cnSize, 0, 90)
+            '下部ライン
+            gp.AddLine(drawRect.Width - drawRect.Height, drawRect.Y + drawRect.Height, drawRect.X + drawRect.Height, drawRect.Y + drawRect.Height)
+            '左下角
+            gp.AddArc(drawRect.X, drawRect.Y + drawRect.Height - cnSize, cnSize, cnSize, 90, 90)
+
+            If isClose Then
+                gp.CloseFigure()
+            End If
+
+            Return gp
+        End Function
+
     End Class
 
 End Namespace

@@ -1,0 +1,13 @@
+#!/usr/bin/env bash
+# Installs the Debian packages that the program, its stand-ins and its tests need and that a new
+# machine lacks: Mono, Xvfb, PostgreSQL (database stand-in), jlha-utils and gcc (Unlha32
+# stand-in), xdg-utils (folder and mail-draft opening), xdotool (tests answer dialogs of a
+# separate program).
+set -u
+need=()
+for p in mono-complete xvfb xauth postgresql jlha-utils gcc libc6-dev xdg-utils xdotool; do
+  dpkg -s "$p" >/dev/null 2>&1 || need+=("$p")
+done
+if [ ${#need[@]} -gt 0 ]; then
+  apt-get update -q && DEBIAN_FRONTEND=noninteractive apt-get install -y -q "${need[@]}" || exit 1
+fi
