@@ -69,7 +69,7 @@ Namespace IO
             Try
                 ' Created by ProgID, so Excel must be installed, but no interop assembly is
                 ' referenced.
-                Me._excelApplication = Activator.CreateInstance(Type.GetTypeFromProgID("Excel.Application"))
+                Me._excelApplication = CreateObject("Excel.Application")
                 Me._excelWorkbooks = Me._excelApplication.Workbooks
                 Me._excelWorkbook = Me._excelWorkbooks.Open(fpath)
                 Me._excelWorksheets = Me._excelWorkbook.Worksheets
@@ -93,7 +93,7 @@ Namespace IO
             Dim l As New List(Of String)
 
             Try
-                Me._excelApplication = Activator.CreateInstance(Type.GetTypeFromProgID("Excel.Application"))
+                Me._excelApplication = CreateObject("Excel.Application")
                 Me._excelWorkbooks = Me._excelApplication.Workbooks
                 Me._excelWorkbook = Me._excelWorkbooks.Open(fpath)
                 Me._excelWorksheets = Me._excelWorkbook.Worksheets
