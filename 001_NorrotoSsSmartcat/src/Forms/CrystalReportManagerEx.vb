@@ -1,5 +1,4 @@
 Imports Norroto.West
-Imports ZenneNo
 Imports ZenneNo.Utility
 
 Imports Norroto.West.CrystalReport
@@ -79,7 +78,7 @@ Namespace Forms
 
                     ' Only types "0" and "2" set a paper name; other values keep the previous one.
                     ' If several sizes share that name, the last RawKind wins.
-                    For Each ps As PaperSize In dm.PrinterSettings.PaperSizes
+                    For Each ps As Printing.PaperSize In dm.PrinterSettings.PaperSizes
                         If _readPrintSetting.MyPaperSizeName = ps.PaperName Then
                             _readPrintSetting.MyPaperSize = ps.RawKind
                         End If
@@ -98,7 +97,7 @@ Namespace Forms
                     End If
 
                     ' If no tray has the chosen name, the source fields keep their earlier values.
-                    For Each pss As PaperSource In dm.PrinterSettings.PaperSources
+                    For Each pss As Printing.PaperSource In dm.PrinterSettings.PaperSources
                         If pss.SourceName = lengusi Then
                             _readPrintSetting.MyPaperSourceName = lengusi
                             _readPrintSetting.MyPaperSource = pss.RawKind
@@ -181,10 +180,10 @@ Namespace Forms
                     Return IO.Path.GetFullPath(Me.PrintSettingSaveDir)
                 Case CrystalReportManager.PrintSettingSaveDirModeList.SpecialFolderApplicationData
                     'folder\applicationData
-                    SpFolderPath = Utility.SharedApplication.GetSpFolderApplicationData()
+                    SpFolderPath = SharedApplication.GetSpFolderApplicationData()
                 Case CrystalReportManager.PrintSettingSaveDirModeList.SpecialFolderLocalApplicationData
                     'folder\localApplicationData
-                    SpFolderPath = Utility.SharedApplication.GetSpFolderLocalApplicationData()
+                    SpFolderPath = SharedApplication.GetSpFolderLocalApplicationData()
                 Case CrystalReportManager.PrintSettingSaveDirModeList.ApplicationStartUpPath
                     '実行ファイルフォルダです
                     SpFolderPath = Application.StartupPath

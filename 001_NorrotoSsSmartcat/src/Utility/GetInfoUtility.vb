@@ -7,7 +7,6 @@ Imports Norroto.Ss.Smartcat.Manager.DatabaseEntityManagerBase
 Imports System.Text
 Imports ZenneNo.DataAccess
 Imports ZenneNo.IO
-Imports ZenneNo
 Imports System.IO
 Imports System.Diagnostics
 

@@ -158,6 +158,7 @@ Namespace Forms
             F11 = 122
             F12 = 123
             Esc = 27
+            escKey = Esc
             Enter = 13
         End Enum
 

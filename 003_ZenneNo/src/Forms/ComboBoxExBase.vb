@@ -1989,6 +1989,7 @@ Namespace Forms
         ''' </summary>
         Public Enum MustInputTypeList As Integer
             None = 0
+            Normal = None
             MustSelectIndex = 1
             MustInputText = 2
             TopIndexError = 3

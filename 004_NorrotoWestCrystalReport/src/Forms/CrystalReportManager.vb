@@ -9,7 +9,6 @@ Imports ZenneNo.Utility
 Imports Norroto.West.CrystalReport.EnumType
 Imports System.Text
 Imports System.IO
-Imports System.Windows.Forms
 
 Namespace Forms
 
