@@ -12,10 +12,13 @@ dotnet build Smartcat.sln -c Release -nologo -v q || exit 1
 out=tests/Smartcat.Tests/bin/Release/net48
 stubs/unlha32/build.sh "$out" >/dev/null || exit 1
 
-# the SmartCat database stand-in, fresh for the tests, stopped by pid at the end
-export SMARTCAT_DB_DIR=/tmp/smartcat-db-test
-SMARTCAT_DB_RESET=1 stubs/smartcat-db/start.sh >/dev/null || exit 1
-trap 'stubs/smartcat-db/stop.sh 2>/dev/null' EXIT
+# the SmartCat database stand-in, fresh for the tests and stopped by pid at the end; one that
+# already serves the program's port (started by ./start.sh) is used as it is
+if ! (exec 3<>/dev/tcp/127.0.0.1/59626) 2>/dev/null; then
+  export SMARTCAT_DB_DIR=/tmp/smartcat-db-test
+  SMARTCAT_DB_RESET=1 stubs/smartcat-db/start.sh >/dev/null || exit 1
+  trap 'stubs/smartcat-db/stop.sh 2>/dev/null' EXIT
+fi
 export PATH="$root/stubs/bin:$PATH"
 
 packages=$(dotnet nuget locals global-packages -l | sed 's/^global-packages: *//')
