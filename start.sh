@@ -4,6 +4,8 @@
 # stubs/bin come first on PATH, and the program runs through a copy of the mono binary named like
 # it (a copy, not a symlink: only then is the process name the program's own, which Main's
 # single-instance check counts). It opens on $DISPLAY, or under xvfb-run where there is none.
+# Mail goes to the local SMTP sink of stubs/mail/with-mail-sink.sh (printed to
+# /tmp/smartcat-mail.log) when AllowSendMail.txt stands beside the exe.
 set -u
 cd "$(dirname "$0")"
 root=$(pwd)
@@ -19,6 +21,6 @@ mono=$(command -v mono-sgen || command -v mono)
 cmp -s "$mono" "$bin/NorrotoSsSmartcat" || cp "$mono" "$bin/NorrotoSsSmartcat"
 cd "$bin"
 if [ -n "${DISPLAY:-}" ]; then
-  exec ./NorrotoSsSmartcat NorrotoSsSmartcat.exe "$@"
+  exec "$root/stubs/mail/with-mail-sink.sh" ./NorrotoSsSmartcat NorrotoSsSmartcat.exe "$@"
 fi
-exec xvfb-run -a -s "-screen 0 1280x1024x24" ./NorrotoSsSmartcat NorrotoSsSmartcat.exe "$@"
+exec "$root/stubs/mail/with-mail-sink.sh" xvfb-run -a -s "-screen 0 1280x1024x24" ./NorrotoSsSmartcat NorrotoSsSmartcat.exe "$@"

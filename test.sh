@@ -22,12 +22,18 @@ fi
 export PATH="$root/stubs/bin:$PATH"
 
 packages=$(dotnet nuget locals global-packages -l | sed 's/^global-packages: *//')
-runner="$packages/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe"
+# the runner is started from the test folder, so that the program under test (copied there with
+# its data files) finds them beside the entry assembly as it does beside its own exe
+cp "$packages"/xunit.runner.console/2.9.3/tools/net472/* "$out/"
+runner="$out/xunit.console.exe"
 results="$root/results.xml"
 rm -f "$results"
 export MONO_IOMAP=all
-xvfb-run -a -s "-screen 0 1280x1024x24" mono "$runner" "$out/Smartcat.Tests.dll" -nologo -noshadow -xml "$results"
+export SMARTCAT_MAIL_LOG=/tmp/smartcat-mail-test.log
+rm -f "$SMARTCAT_MAIL_LOG"
+stubs/mail/with-mail-sink.sh xvfb-run -a -s "-screen 0 1280x1024x24" mono "$runner" "$out/Smartcat.Tests.dll" -nologo -noshadow -xml "$results"
 rc=$?
+[ -f "$SMARTCAT_MAIL_LOG.pid" ] && kill "$(cat "$SMARTCAT_MAIL_LOG.pid")" 2>/dev/null && rm -f "$SMARTCAT_MAIL_LOG.pid"
 
 [ -f "$results" ] || { echo "0 passed, 1 failed"; exit 1; }
 python3 - "$results" <<'PY'
