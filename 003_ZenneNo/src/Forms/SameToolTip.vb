@@ -288,13 +288,14 @@ Public Partial Class SameToolTip
         End Using
 
         'ポップアップフォームのリージョン設定
-        Using reg2 As New Region(ballonPath)
-            Using reg As New Region(bBallonPath)
-                reg2.Union(reg)
-                ' Only the balloon and its shadow remain part of the window. The rest of the 1000
-                ' by 1000 area is neither shown nor clickable.
-                _popupForm.Region = reg2
-            End Using
+        ' The form owns the Region it is given (it disposes the old one when a new one is set),
+        ' so reg2 is not disposed here: Mono clips every later paint with it.
+        Dim reg2 As New Region(ballonPath)
+        Using reg As New Region(bBallonPath)
+            reg2.Union(reg)
+            ' Only the balloon and its shadow remain part of the window. The rest of the 1000
+            ' by 1000 area is neither shown nor clickable.
+            _popupForm.Region = reg2
         End Using
     End Sub
 

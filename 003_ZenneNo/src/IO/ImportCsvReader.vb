@@ -174,6 +174,8 @@ Namespace IO
 							'フィールドトリム処理
 							FieldTrim(readValue, readValueEdit, field)
 							'文字列をプロパティに設定する
+							' A filler with no property of its name is read past.
+							If properties(i) Is Nothing Then Continue For
 							properties(i).SetValue(entityForImport, readValue, Nothing)
 							properties(i).SetValue(entityForEdit, readValueEdit, Nothing)
 						Next

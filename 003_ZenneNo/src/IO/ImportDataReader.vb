@@ -339,6 +339,8 @@ Namespace IO
             For fldIdx As Integer = 0 To _fieldSettingCtrl.Fields.Count - 1
                 ' Every field is checked even after one fails, so all field errors of the row are
                 ' collected. Each field stops at its first failing check.
+                ' Fillers are read past, not checked (their key is "Filler" plus position, not FieldName).
+                If _fieldSettingCtrl.Fields(fldIdx).IsFiller Then Continue For
                 If Me.ErrorCheckField(row, _fieldSettingCtrl.Fields(fldIdx).FieldName) = False Then
                     iCouErr += 1
                 End If

@@ -262,6 +262,8 @@ Namespace IO
                                     Dim dispName As String = cellsString
                                     Me.FieldTrim(fld.FieldTrim, cellsString, dispName)
 
+                                    ' A filler with no property of its name is read past.
+                                    If EntityPropinfoList(c - 1) Is Nothing Then Continue For
                                     EntityPropinfoList(c - 1).SetValue(enImp, cellsString, Nothing)
                                     EntityPropinfoList(c - 1).SetValue(enEdit, dispName, Nothing)
                                 Next

@@ -95,6 +95,8 @@ Namespace IO
                         Me.FieldTrim(byteField, dispField, fld)
 
                         fstart += fld.MaxLength
+                        ' A filler with no property of its name is read past.
+                        If EntityPropinfoList(i) Is Nothing Then Continue For
                         EntityPropinfoList(i).SetValue(enImp, byteField, Nothing)
                         EntityPropinfoList(i).SetValue(enEdit, dispField, Nothing)
                     Next
