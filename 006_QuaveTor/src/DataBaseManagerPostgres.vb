@@ -351,7 +351,8 @@ Public Class DataBaseManagerPostgres
             Case DbExecuteMode.sqlString
 
                 For Each info As SqlBindInfo In Me.BindInfo
-                    cmd.Parameters.AddWithValue(info.BindParamName, info.BindParamValue)
+                    ' Npgsql rejects a parameter whose value is Nothing: an unset value goes as NULL.
+                    cmd.Parameters.AddWithValue(info.BindParamName, If(info.BindParamValue, DBNull.Value))
                 Next
 
             Case DbExecuteMode.sqlStringArray
@@ -373,7 +374,7 @@ Public Class DataBaseManagerPostgres
             Case DbExecuteMode.sqlStringArray
 
                 For Each info As SqlBindArrayInfo In Me.BindArrayInfo.Values()
-                    cmd.Parameters.AddWithValue(info.BindParamName, info.BindParamValue.Item(idx))
+                    cmd.Parameters.AddWithValue(info.BindParamName, If(info.BindParamValue.Item(idx), DBNull.Value))
                 Next
         End Select
     End Sub

@@ -60,9 +60,13 @@ Public MustInherit Class DatabaseEntityManagerPostgres(Of entityType)
         For i As Integer = 1 To tryNum
             If (i < tryNum) Then
                 'ロック例外になっても処理ストップしない
+                ' A failed statement aborts the whole PostgreSQL transaction, so a quiet attempt
+                ' runs under a savepoint that its failure goes back to.
+                Me.GetDatabaseManager.Save("TABLE_LOCK")
                 If Me.GetDatabaseManager.ExecuteLockNonQuery(sql.ToSql, DbExecuteMode.sqlNone) = True Then
                     Exit For
                 End If
+                Me.GetDatabaseManager.Rollback("TABLE_LOCK")
             Else
                 'ロック例外は処理ストップ
                 Me.GetDatabaseManager.ExecuteNonQuery(sql.ToSql, DbExecuteMode.sqlNone)

@@ -17,6 +17,8 @@ Public Class OracleConnection
     Implements IDisposable
 
     Friend Npgsql As NpgsqlConnection
+    ''' <summary>The transaction begun here, Nothing once it is committed or rolled back.</summary>
+    Friend Transaction As NpgsqlTransaction
     Public Property ConnectionString As String
 
     Public Sub Open()
@@ -37,10 +39,12 @@ Public Class OracleConnection
 
     Public Sub Close()
         Npgsql.Close()
+        Transaction = Nothing
     End Sub
 
     Public Function BeginTransaction() As OracleTransaction
-        Return New OracleTransaction(Npgsql.BeginTransaction())
+        Transaction = Npgsql.BeginTransaction()
+        Return New OracleTransaction(Me)
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -51,10 +55,12 @@ End Class
 Public Class OracleTransaction
     Implements IDisposable
 
+    Private ReadOnly _cnn As OracleConnection
     Private ReadOnly _trn As NpgsqlTransaction
 
-    Friend Sub New(ByVal trn As NpgsqlTransaction)
-        _trn = trn
+    Friend Sub New(ByVal cnn As OracleConnection)
+        _cnn = cnn
+        _trn = cnn.Transaction
     End Sub
 
     Public Sub Save(ByVal savepointName As String)
@@ -63,6 +69,7 @@ Public Class OracleTransaction
 
     Public Sub Rollback()
         _trn.Rollback()
+        _cnn.Transaction = Nothing
     End Sub
 
     Public Sub Rollback(ByVal savepointName As String)
@@ -71,6 +78,7 @@ Public Class OracleTransaction
 
     Public Sub Commit()
         _trn.Commit()
+        _cnn.Transaction = Nothing
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -95,11 +103,7 @@ Public Class OracleCommand
 
     Public Function ExecuteReader() As OracleDataReader
         SetCommand(0)
-        Try
-            Return New OracleDataReader(_cmd.ExecuteReader())
-        Catch ex As NpgsqlException
-            Throw New OracleException(ex, 0)
-        End Try
+        Return Run(Function() New OracleDataReader(_cmd.ExecuteReader()), 0)
     End Function
 
     ''' <summary>An array bind returns the rows affected by all executions.</summary>
@@ -107,13 +111,24 @@ Public Class OracleCommand
         Dim total As Integer = 0
         For row As Integer = 0 To Math.Max(ArrayBindCount, 1) - 1
             SetCommand(row)
-            Try
-                total += _cmd.ExecuteNonQuery()
-            Catch ex As NpgsqlException
-                Throw New OracleException(ex, row)
-            End Try
+            total += Run(Function() _cmd.ExecuteNonQuery(), row)
         Next
         Return total
+    End Function
+
+    ''' <summary>
+    ''' A failed statement undoes only itself in Oracle but the whole transaction in PostgreSQL, so
+    ''' inside a transaction each statement runs under a savepoint that a failure goes back to.
+    ''' </summary>
+    Private Function Run(Of T)(ByVal exec As Func(Of T), ByVal row As Integer) As T
+        Dim trn As NpgsqlTransaction = Connection.Transaction
+        If trn IsNot Nothing Then trn.Save("ORACLE_STATEMENT")
+        Try
+            Return exec()
+        Catch ex As NpgsqlException
+            If trn IsNot Nothing Then trn.Rollback("ORACLE_STATEMENT")
+            Throw New OracleException(ex, row)
+        End Try
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
