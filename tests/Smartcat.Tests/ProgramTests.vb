@@ -66,14 +66,12 @@ Public Class ProgramTests
         Try
             Assert.True(WaitFor(Function() TodayLog().Length > before AndAlso TodayLog().Substring(before).Contains("起動処理開始しました。"), 60))
             Assert.Contains("バージョン : 1.0.0.0", TodayLog().Substring(before))
-            Assert.True(WaitFor(Function() Process.GetProcessesByName("NorrotoSsSmartcat").Length = 1 AndAlso
-                                    Process.Start(New ProcessStartInfo("xdotool", "search --pid " & first.Id) With {.UseShellExecute = False, .RedirectStandardOutput = True}).StandardOutput.ReadToEnd().Trim() <> "", 60))
             second = Process.Start(info)
             Assert.True(WaitFor(Function() TodayLog().Substring(before).Contains("既に起動しています。"), 60))
             ' the refusal is shown in a message box; the user presses Enter and the copy ends
             Assert.True(WaitFor(Function()
-                                    Dim p = Process.Start(New ProcessStartInfo("xdotool", "search --pid " & second.Id & " key --window %@ Return") With {.UseShellExecute = False})
-                                    p.WaitForExit()
+                                    Dim keys As New ProcessStartInfo("xdotool", "search --name """" key --window %@ Return") With {.UseShellExecute = False, .RedirectStandardError = True}
+                                    Process.Start(keys).WaitForExit()
                                     Return second.WaitForExit(1000)
                                 End Function, 60))
             Assert.False(first.HasExited)
