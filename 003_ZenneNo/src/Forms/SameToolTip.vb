@@ -292,8 +292,10 @@ Public Partial Class SameToolTip
             Using reg As New Region(bBallonPath)
                 reg2.Union(reg)
                 ' Only the balloon and its shadow remain part of the window. The rest of the 1000
-                ' by 1000 area is neither shown nor clickable.
-                _popupForm.Region = reg2
+                ' by 1000 area is neither shown nor clickable. The window keeps the region it is
+                ' given, so it gets a copy: reg2 is disposed here and a disposed region breaks the
+                ' window's next paint (and, under Mono, any dialog open at the time).
+                _popupForm.Region = reg2.Clone()
             End Using
         End Using
     End Sub
