@@ -200,54 +200,59 @@ End Enum
 Public Class OracleDataReader
     Implements IDisposable
 
-    Private ReadOnly _reader As NpgsqlDataReader
+    ' The rows are read at once: an Oracle connection serves further commands while a reader is
+    ' open, a PostgreSQL connection does not.
+    Private ReadOnly _rows As New DataTable
+    Private _row As Integer = -1
 
     Friend Sub New(ByVal reader As NpgsqlDataReader)
-        _reader = reader
+        Using reader
+            _rows.Load(reader)
+        End Using
     End Sub
 
     Public Function Read() As Boolean
-        Return _reader.Read()
+        _row += 1
+        Return _row < _rows.Rows.Count
     End Function
 
     Public Sub Close()
-        _reader.Close()
     End Sub
 
     Public ReadOnly Property Item(ByVal i As Integer) As Object
         Get
-            Return _reader(i)
+            Return _rows.Rows(_row)(i)
         End Get
     End Property
 
     Public ReadOnly Property Item(ByVal name As String) As Object
         Get
-            Return _reader(name)
+            Return _rows.Rows(_row)(name)
         End Get
     End Property
 
     Public Function GetName(ByVal i As Integer) As String
-        Return _reader.GetName(i).ToUpperInvariant()
+        Return _rows.Columns(i).ColumnName.ToUpperInvariant()
     End Function
 
     Public Function GetFieldType(ByVal i As Integer) As Type
-        Return _reader.GetFieldType(i)
+        Return _rows.Columns(i).DataType
     End Function
 
     Public ReadOnly Property FieldCount As Integer
         Get
-            Return _reader.FieldCount
+            Return _rows.Columns.Count
         End Get
     End Property
 
     Public ReadOnly Property HasRows As Boolean
         Get
-            Return _reader.HasRows
+            Return _rows.Rows.Count > 0
         End Get
     End Property
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        _reader.Dispose()
+        _rows.Dispose()
     End Sub
 End Class
 

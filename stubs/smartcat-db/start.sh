@@ -3,7 +3,7 @@
 # installed host application runs on 127.0.0.1:59626 and that 001_NorrotoSsSmartcat connects to.
 # Creates (once) a cluster of its own under DATA_FOLDER, starts it listening only on
 # 127.0.0.1:59626 with its own unix socket folder, creates the roles scmain and "SPS_MAIN" (the
-# Oracle path's user, upper case, a member of scmain so it sees the same tables) with password
+# Oracle path's user, upper case, with the same tables in a schema of its own) with password
 # YOUR_DB_PASSWORD and the database scmain (owner scmain) loaded from schema.sql, writes the
 # server's pid to DATA_FOLDER/server.pid and prints it on stdout.
 # Rerun-safe: a running server is not started again, an existing database is kept.
@@ -85,6 +85,10 @@ if [ -z "$($PSQL -U postgres -d postgres -tAc "SELECT 1 FROM pg_database WHERE d
     say "creating database scmain"
     $PSQL -U postgres -d postgres -c "CREATE DATABASE scmain OWNER scmain ENCODING 'UTF8' TEMPLATE template0"
     $PSQL -U scmain -d scmain -1 -f "$HERE/schema.sql"
+    # the Oracle side is a database of its own: the same tables in SPS_MAIN's own schema,
+    # which comes first in its search_path ("$user")
+    $PSQL -U postgres -d scmain -c 'CREATE SCHEMA "SPS_MAIN" AUTHORIZATION "SPS_MAIN"'
+    $PSQL -U SPS_MAIN -d scmain -1 -f "$HERE/schema.sql"
 fi
 
 echo "$PID" >"$PIDFILE"

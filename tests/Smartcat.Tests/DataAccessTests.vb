@@ -41,15 +41,17 @@ Public Class DataAccessTests
         Return sql
     End Function
 
-    ''' <summary>Deletes the m_hanyo_m / m_hanyo_h rows whose code starts with prefix.</summary>
+    ''' <summary>Deletes the m_hanyo_m / m_hanyo_h rows whose code starts with prefix, on both sides (the Oracle side's tables are its own).</summary>
     Friend Shared Sub DeleteRows(ByVal prefix As String)
-        Using db = OpenPg()
-            For Each table In {"m_hanyo_m", "m_hanyo_h"}
-                Dim sql = Bound("P", prefix & "%", "DELETE FROM " & table & " WHERE hanyo_code LIKE :P")
-                db.AddBindInfo(sql)
-                db.ExecuteNonQuery(sql.ToSql, DbExecuteMode.Bind)
-            Next
-        End Using
+        For Each db As AbstractDataBaseManager In {OpenPg(), OpenOra()}
+            Using db
+                For Each table In {"m_hanyo_m", "m_hanyo_h"}
+                    Dim sql = Bound("P", prefix & "%", "DELETE FROM " & table & " WHERE hanyo_code LIKE :P")
+                    db.AddBindInfo(sql)
+                    db.ExecuteNonQuery(sql.ToSql, DbExecuteMode.Bind)
+                Next
+            End Using
+        Next
     End Sub
 
     Public Sub New()

@@ -119,19 +119,15 @@ Public Class MyPostgresManager
             sb.Append(";Port=").Append(sharedInfo.DbPort)
 
             sb.Append(";Database=").Append(sharedInfo.DbName)
-            ' The port alone selects the encoding: 59625 gets UNICODE and 59626 gets UTF-8. Any
-            ' other port gets neither option.
+            ' The port alone selects the encoding: 59625 and 59626 get UTF-8 (PostgreSQL's
+            ' UNICODE). Any other port gets no option.
             If sharedInfo.DbPort = "59625" Then
-                sb.Append(";Encoding=UNICODE")
+                sb.Append(";Encoding=UTF-8")
             ElseIf sharedInfo.DbPort = "59626" Then
                 sb.Append(";Encoding=UTF-8")
             End If
             sb.Append(";User Id=").Append(sharedInfo.DbUserName)
             sb.Append(";Password=").Append(sharedInfo.DbPassWord)
-            ' Only port 59625 adds Preload Reader.
-            If sharedInfo.DbPort = "59625" Then
-                sb.Append(";Preload Reader = true;")
-            End If
             lastConStr = sb.ToString()
 
             Dim serializer As New XmlSerializer(GetType(WkEntityConfigFile))
@@ -230,9 +226,8 @@ Public Class MyPostgresManager
             Return True
         Catch ex As Exception
             ' A failure on port 59626 retries once on 59625. By then DbUserName is set, so the
-            ' retry skips the file and builds the string from sharedInfo, with UNICODE and Preload
-            ' Reader. If the retry also fails, its exception propagates, the lines below do not
-            ' run, and DbPort stays 59625.
+            ' retry skips the file and builds the string from sharedInfo. If the retry also fails,
+            ' its exception propagates, the lines below do not run, and DbPort stays 59625.
             If sharedInfo.DbPort = "59626" Then
                 sharedInfo.DbPort = "59625"
                 If Me.MyOpen(sharedInfo) Then

@@ -665,7 +665,9 @@ Namespace Forms
                                 Finally
                                     'CallBackが発動していない場合，Closeを入れる必要あり
                                     'Focus設定では動作しないが，以後の設定処理はすべて実施
-                                    Me.FindForm.Activate()
+                                    ' The click may already have closed the form (SSS does on every
+                                    ' path), leaving the button without one.
+                                    Me.FindForm()?.Activate()
                                 End Try
                             End Using
 
