@@ -1,4 +1,5 @@
 Imports System.IO
+Imports Norroto.Ss.Smartcat
 Imports Npgsql
 Imports Xunit
 
@@ -121,5 +122,26 @@ Public Class ProgramRunTests
             File.WriteAllText("/etc/hosts", hosts)
         End Try
         Assert.Equal(logs + 1, Directory.GetFiles(ProgramTests.Folder, "SendMail_*.log").Length)
+    End Sub
+
+    <Fact>
+    Public Sub ConnectionFileGivesTheEncryptedPasswordAndItsServer()
+        Dim folder = Path.Combine(Path.GetTempPath(), "connect-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(folder)
+        Dim secret = Utility.TripleDes.EncryptString("YOUR_DB_PASSWORD")
+        File.WriteAllLines(Path.Combine(folder, "connect2.txt"), {
+            "Server=127.0.0.1;Port=59626;Database=scmain;User Id=scmain;Password=" & secret & ";Encoding=UTF-8;",
+            "scmain|" & secret & "|scmain|127.0.0.1|59626"}, Text.Encoding.GetEncoding("shift_jis"))
+        Dim info As New MyApplication.SharedInformation() With {.ApplicationFolderPath = folder}
+        Dim manager As New DataAccess.MyPostgresManager()
+        Try
+            Assert.True(manager.MyOpen(info))
+            Assert.True(manager.UseConnectText)
+            Assert.Equal("YOUR_DB_PASSWORD", info.DbPassWord)
+            Assert.Equal("59626", info.DbPort)
+        Finally
+            manager.Close()
+            Directory.Delete(folder, True)
+        End Try
     End Sub
 End Class
