@@ -102,7 +102,8 @@ Public Class PrintPreView
 
     Private Sub mniPrint_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mniPrint.Click
         '印刷メニュー
-        Dim args As New PrintMenuClickEventArgs(_totalPage, ppvControl.StartPage)
+        ' StartPage is zero-based; the page handed on is the one shown, as PrintOrderDialog takes it.
+        Dim args As New PrintMenuClickEventArgs(_totalPage, ppvControl.StartPage + 1)
 
         RaiseEvent PrintMenuClick(Me, args)
 

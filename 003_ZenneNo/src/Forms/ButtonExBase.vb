@@ -625,11 +625,13 @@ Namespace Forms
                 '**********************************************************************
                 '全ての画面有効化よりも前に「絶対に実行したい前処理があるならば，ここに記述する
                 '無効化している画面で使用することはまずないであろう
-                formex = CType(Me.FindForm, FormExBase)
+                ' Only a clear button needs a FormExBase: on a plain Form (MsgBoxForm) formex is
+                ' Nothing and ClickBefore gets no wait setting.
+                formex = TryCast(Me.FindForm, FormExBase)
                 ' ClickBefore runs before any wait window exists and receives the form's
                 ' WaitWinSetting. Handlers can therefore change it before InitForm applies it in
                 ' the main-thread mode.
-                beforeArgs = New ButtonClickBeforeEventArgs(formex.WaitWinSetting)
+                beforeArgs = New ButtonClickBeforeEventArgs(formex?.WaitWinSetting)
                 RaiseEvent ClickBefore(Me, beforeArgs)
 
                 '*****************************************************************
