@@ -19,6 +19,8 @@ if ! (exec 3<>/dev/tcp/127.0.0.1/59626) 2>/dev/null; then
   SMARTCAT_DB_RESET=1 stubs/smartcat-db/start.sh >/dev/null || exit 1
   trap 'stubs/smartcat-db/stop.sh 2>/dev/null' EXIT
 fi
+# the tests' printers (CUPS queues printing to nothing), there from the first test on
+stubs/cups/start.sh || exit 1
 export PATH="$root/stubs/bin:$PATH"
 
 packages=$(dotnet nuget locals global-packages -l | sed 's/^global-packages: *//')

@@ -209,6 +209,8 @@ Public Class CrystalReportPrintDialog
     Private Sub btnOK_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnOK.Click
         If MyErrorCheck(Me) = False Then
             MyErrorShow()
+            ' btnOK's DialogResult would close the dialog as OK; it stays open for the user to correct.
+            Me.DialogResult = DialogResult.None
             Exit Sub
         End If
         _myPrintSetting.MyPrinterName = cmbPrinter.SelectedValue
