@@ -156,6 +156,7 @@ Public Class DialogsTests
                                         Else
                                             Xdo.Click(buttons(2), New Point(5, 5))
                                         End If
+                                        Xdo.Pump(3000, Function() Not f.Visible)
                                         Assert.False(f.Visible)
                                     End Sub)
                 Using New DialogAnswerer(AddressOf d.Handler)
@@ -186,6 +187,7 @@ Public Class DialogsTests
             Dim d As New DialogDrive
             d.On(Of CalendarWindow)(Sub(f)
                                         Xdo.Keys(f, "Escape")
+                                        Xdo.Pump(3000, Function() Not f.Visible)
                                         Assert.False(f.Visible)
                                     End Sub)
             Using New DialogAnswerer(AddressOf d.Handler)
@@ -202,6 +204,7 @@ Public Class DialogsTests
                                         Dim cal = f.Controls.OfType(Of MonthCalendar)().Single()
                                         opened = cal.SelectionStart
                                         Xdo.Click(cal, DayPoint(cal, New Date(2024, 3, 20)))
+                                        Xdo.Pump(3000, Function() Not f.Visible)
                                         Assert.False(f.Visible)
                                     End Sub)
             Using New DialogAnswerer(AddressOf d.Handler)
@@ -263,6 +266,7 @@ Public Class DialogsTests
         Dim row = Array.IndexOf(listed, wanted)
         Dim cell = grid.GetCellDisplayRectangle(1, row, False)
         Xdo.Click(grid, New Point(cell.X + cell.Width \ 2, cell.Y + cell.Height \ 2), twice:=True)
+        Xdo.Pump(3000, Function() Not f.Visible)
         Assert.False(f.Visible)
         Return listed
     End Function
@@ -400,6 +404,7 @@ Public Class DialogsTests
                                           Dim chk = Find(Of CheckBox)(f, "chkCollated")
                                           Xdo.Click(chk, New Point(6, chk.Height \ 2))
                                           Find(Of Button)(f, "btnPrint").PerformClick()
+                                          Xdo.Pump(3000, Function() Not f.Visible)
                                           Assert.False(f.Visible)
                                       End Sub)
             Using New DialogAnswerer(AddressOf d.Handler)
@@ -502,6 +507,7 @@ Public Class DialogsTests
                                   seen.Add(item("mniNowPage").Text & " " & ppv.StartPage)
                                   item("mniPrint").PerformClick()
                                   Xdo.Keys(f, "Escape")
+                                  Xdo.Pump(3000, Function() Not f.Visible)
                                   Assert.False(f.Visible)
                               End Sub)
         Using pv As New PrintPreView(doc)
