@@ -24,8 +24,10 @@ stubs/cups/start.sh || exit 1
 export PATH="$root/stubs/bin:$PATH"
 
 packages=$(dotnet nuget locals global-packages -l | sed 's/^global-packages: *//')
-# the runner is started from the test folder, so that the program under test (copied there with
-# its data files) finds them beside the entry assembly as it does beside its own exe
+# the runner is started from the test folder and runs the tests in its own application domain
+# (whose base directory, unlike a new domain's under Mono, ends in a separator, as the program's
+# does), so that the program under test, copied there with its data files, finds them as it
+# does beside its own exe
 cp "$packages"/xunit.runner.console/2.9.3/tools/net472/* "$out/"
 runner="$out/xunit.console.exe"
 results="$root/results.xml"
@@ -33,7 +35,7 @@ rm -f "$results"
 export MONO_IOMAP=all
 export SMARTCAT_MAIL_LOG=/tmp/smartcat-mail-test.log
 rm -f "$SMARTCAT_MAIL_LOG"
-stubs/mail/with-mail-sink.sh xvfb-run -a -s "-screen 0 1280x1024x24" mono "$runner" "$out/Smartcat.Tests.dll" -nologo -noshadow -xml "$results"
+stubs/mail/with-mail-sink.sh xvfb-run -a -s "-screen 0 1280x1024x24" mono "$runner" "$out/Smartcat.Tests.dll" -nologo -noshadow -appdomains denied -xml "$results"
 rc=$?
 [ -f "$SMARTCAT_MAIL_LOG.pid" ] && kill "$(cat "$SMARTCAT_MAIL_LOG.pid")" 2>/dev/null && rm -f "$SMARTCAT_MAIL_LOG.pid"
 
