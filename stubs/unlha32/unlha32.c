@@ -2,7 +2,7 @@
  * unlha32.c - native stand-in for the Windows LZH archiver DLL Unlha32.dll, for running
  * 001_NorrotoSsSmartcat under Mono on Linux (callers: src/Utility/Unlha32Utility.vb,
  * GetInfoUtility.wkFolderArc). Built as libunlha32.so; Mono finds it through the dllmap in the
- * program's .exe.config (see dllmap.txt).
+ * program's .exe.config (001_NorrotoSsSmartcat/src/App.config).
  *
  * Exports what the program declares:
  *   unsigned short UnlhaGetVersion(void)  version of this stand-in (100 = 1.00)
