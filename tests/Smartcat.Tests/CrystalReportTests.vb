@@ -42,10 +42,6 @@ Public Class CrystalReportTests
             .SettingModePaperOrientation = True, .SettingModePaperMargin = True}
     End Function
 
-    Private Shared Function Find(Of T As Control)(f As Control, name As String) As T
-        Return DirectCast(f.Controls.Find(name, True).Single(), T)
-    End Function
-
     ''' <summary>Fills the print settings dialog as a user does and presses OK.</summary>
     Private Shared Function FillPrintDialog(printer As String, sizeRawKind As Integer, sourceName As String,
                                             landscape As Boolean, margins() As String) As Func(Of Form, Boolean)

@@ -49,3 +49,10 @@ Public Class DialogAnswerer
         _timer.Dispose()
     End Sub
 End Class
+
+Friend Module FormLookup
+    ''' <summary>The control of that name anywhere inside the form or control, as the tests reach a form's parts.</summary>
+    Friend Function Find(Of T As Control)(parent As Control, name As String) As T
+        Return DirectCast(parent.Controls.Find(name, True).Single(), T)
+    End Function
+End Module

@@ -380,10 +380,6 @@ Public Class DialogsTests
         End Function
     End Class
 
-    Private Shared Function Find(Of T As Control)(parent As Control, name As String) As T
-        Return DirectCast(parent.Controls.Find(name, True).Single(), T)
-    End Function
-
     <Fact>
     Public Sub PrintOrderDialogHandsTheChosenPagesToTheCaller()
         Dim caller As New PrintCaller

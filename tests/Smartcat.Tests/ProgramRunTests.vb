@@ -36,9 +36,9 @@ Public Class ProgramRunTests
     ''' <summary>Runs the job from the screen and returns the texts of the message boxes answered.</summary>
     Private Shared Function Run(company As String, skipPostgres As Boolean, ParamArray answers() As String) As List(Of String)
         Using form = ProgramTests.OpenScreen(), answerer As New DialogAnswerer(answers)
-            ProgramTests.Find(Of TextBox)(form, "txtCompanyName").Text = company
-            ProgramTests.Find(Of CheckBox)(form, "chkSkipPostgres").Checked = skipPostgres
-            ProgramTests.Find(Of Button)(form, "btnExec1").PerformClick()
+            Find(Of TextBox)(form, "txtCompanyName").Text = company
+            Find(Of CheckBox)(form, "chkSkipPostgres").Checked = skipPostgres
+            Find(Of Button)(form, "btnExec1").PerformClick()
             Assert.False(form.Visible)
             Return answerer.Messages
         End Using

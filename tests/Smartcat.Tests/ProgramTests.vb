@@ -12,10 +12,6 @@ Public Class ProgramTests
 
     Friend Shared ReadOnly Folder As String = AppDomain.CurrentDomain.BaseDirectory
 
-    Friend Shared Function Find(Of T As Control)(f As Form, name As String) As T
-        Return DirectCast(f.Controls.Find(name, True).Single(), T)
-    End Function
-
     ''' <summary>The screen as Main opens it, shown and loaded.</summary>
     Friend Shared Function OpenScreen() As SSS
         Dim form As New SSS()
