@@ -141,6 +141,44 @@ Public Class FormExBaseTests
     End Sub
 
     <Fact>
+    Public Sub EnteringABoxWithAnErrorShowsTheBalloonWithItsMessage()
+        Using f As New FormExBase With {.Name = "FormBalloon", .Width = 400, .Height = 300}
+            NewText(f, "txtName", 0, "名称")
+            Dim code = NewText(f, "txtCode", 1, "コード")
+            code.IsMustInput = True
+            Dim exec = NewExecButton(f, 2)
+            ShowForKeys(f)
+            ClickReadErrors(exec)
+            Assert.Same(code, f.ActiveControl)
+            Application.DoEvents()
+
+            ' Below the box, inside the balloon's border, past its arrow: the message's line.
+            Dim at = code.PointToScreen(New Point(6, code.Height + 16))
+            Using shot As New Bitmap(90, 16)
+                Using g = Graphics.FromImage(shot)
+                    g.CopyFromScreen(at, Point.Empty, shot.Size)
+                End Using
+                Dim pixels = Enumerable.Range(0, shot.Width * shot.Height).Select(Function(i) shot.GetPixel(i Mod shot.Width, i \ shot.Width).ToArgb()).ToList()
+                Assert.Contains(Color.LavenderBlush.ToArgb(), pixels)
+                Assert.Contains(Color.Maroon.ToArgb(), pixels)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub HidingALinkedBoxHidesItsCaption()
+        Using f As New FormExBase With {.Name = "FormLink"}
+            Dim caption As New LabelExBase With {.Name = "lblCode", .Text = "コード", .Left = 150}
+            f.Controls.Add(caption)
+            Dim code = NewText(f, "txtCode", 0, "コード")
+            code.LinkControl.Add(New LinkControlSetteing With {.LinkControl = caption})
+            f.Show()
+            code.Visible = False
+            Assert.False(caption.Visible)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub PanelsMoveOnAndTheClearButtonGoesBackClearingOnlyTheLastPanel()
         Using f As New FormExBase With {.Name = "FormArea"}
             Dim p1 As New PanelExBase With {.Name = "pnlKey", .TabIndex = 0, .Height = 40}

@@ -98,7 +98,7 @@ Namespace Forms
             End Get
             Set(value As Boolean)
                 MyBase.Visible = value
-                OnEnabledAnyChanged(New EventArgs)
+                OnVisibleAnyChanged(New EventArgs)
             End Set
         End Property
 #End Region

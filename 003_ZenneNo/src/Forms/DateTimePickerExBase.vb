@@ -41,7 +41,7 @@ Namespace Forms
             End Get
             Set(ByVal value As Boolean)
                 MyBase.Visible = value
-                OnEnabledAnyChanged(New System.EventArgs)
+                OnVisibleAnyChanged(New System.EventArgs)
             End Set
         End Property
 

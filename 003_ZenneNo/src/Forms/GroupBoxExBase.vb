@@ -64,7 +64,7 @@ Namespace Forms
             End Get
             Set(ByVal value As Boolean)
                 MyBase.Visible = value
-                OnEnabledAnyChanged(New EventArgs)
+                OnVisibleAnyChanged(New EventArgs)
             End Set
         End Property
 

@@ -75,7 +75,7 @@ Namespace Forms
             Set(ByVal value As Boolean)
                 MyBase.Visible = value
 
-                OnEnabledAnyChanged(New System.EventArgs)
+                OnVisibleAnyChanged(New System.EventArgs)
             End Set
         End Property
 

@@ -206,7 +206,7 @@ Public Partial Class SameToolTip
         _isShowPopup = False
     End Sub
 
-    Private Sub SameToolTip_Disposed(sender As Object, e As EventArgs)
+    Private Sub SameToolTip_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed
         ' Cleared first, so a Paint raised while the popup closes returns early.
         _ownerForm = Nothing
 

@@ -127,7 +127,7 @@ Namespace Forms
             End Get
             Set(ByVal value As Boolean)
                 MyBase.Visible = value
-                Call OnEnabledAnyChanged(New EventArgs())
+                Call OnVisibleAnyChanged(New EventArgs())
             End Set
         End Property
 
