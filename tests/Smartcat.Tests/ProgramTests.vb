@@ -1,5 +1,6 @@
 Imports System.IO
 Imports System.Text
+Imports System.Text.RegularExpressions
 Imports System.Threading
 Imports Norroto.Ss.Smartcat
 Imports Xunit
@@ -113,5 +114,22 @@ Public Class ProgramTests
         End Using
         Assert.Equal(1, messages.Count)
         Assert.Contains("必須入力項目です。", messages(0))
+    End Sub
+
+    <Fact>
+    Public Sub ErrorInfoGivesEachExceptionOfAChainOnce()
+        Dim info As String = Nothing
+        Try
+            Try
+                Throw New IOException("内側のエラー")
+            Catch inner As IOException
+                Throw New Exception("外側のエラー", inner)
+            End Try
+        Catch ex As Exception
+            info = Utility.LogMessageUtility.GetBaseExceptionInfo(ex)
+        End Try
+        Assert.Equal(1, Regex.Matches(info, "外側のエラー").Count)
+        Assert.Equal(1, Regex.Matches(info, "内側のエラー").Count)
+        Assert.Equal(2, Regex.Matches(info, "\[ システム定義のエラーメッセージ \]").Count)
     End Sub
 End Class

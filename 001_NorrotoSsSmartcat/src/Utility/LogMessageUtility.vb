@@ -63,7 +63,7 @@ Public Class LogMessageUtility
             errString.AppendLine("--------------------------------------------------------------------------------------")
             errString.AppendLine()
             errString.AppendLine()
-            errString.Append(GetBaseExceptionInfo(ex.InnerException, errString.ToString))
+            errString.Append(GetBaseExceptionInfo(ex.InnerException))
         End If
         Return errString.ToString
     End Function
