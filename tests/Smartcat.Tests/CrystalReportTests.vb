@@ -222,6 +222,7 @@ Public Class CrystalReportTests
         Dim data = {New With {.Code = "A1", .Qty = 3}, New With {.Code = "B2", .Qty = 5}}.ToList()
         Dim shown As String = ""
         Dim ticks = 0
+        Dim pressedAt = 0
         Dim handler = Function(f As Form) As Boolean
                           If TypeOf f Is ZenneNo.PrintOrderDialog Then
                               Find(Of NumericUpDown)(f, "numNCopies").Value = 2
@@ -241,12 +242,17 @@ Public Class CrystalReportTests
                                   shown = (viewer.ReportSource Is rpt) & "|" & Find(Of SplitContainer)(f, "spcMain").Panel2Collapsed
                                   viewer.ShowNthPage(3)
                                   PointerAt(bar, middle, "windowfocus 1 key ctrl+d")   ' keys to the window under the pointer (X focus PointerRoot)
-                              Case 2  ' then presses the print button
-                                  shown &= "|" & Find(Of SplitContainer)(f, "spcMain").Panel2Collapsed & "|" & Find(Of DataGridView)(f, "dgvData").Rows.Count
-                                  PointerAt(bar, middle, "click 1")
                               Case Else
+                                  If pressedAt = 0 Then   ' once the data grid is open (or after 50 ticks), presses the print button
+                                      Dim collapsed = Find(Of SplitContainer)(f, "spcMain").Panel2Collapsed
+                                      If collapsed AndAlso ticks < 50 Then Return False
+                                      shown &= "|" & collapsed & "|" & Find(Of DataGridView)(f, "dgvData").Rows.Count
+                                      PointerAt(bar, middle, "click 1")
+                                      pressedAt = ticks
+                                      Return False
+                                  End If
                                   If rpt.PrintCount = 0 OrElse Application.OpenForms.Cast(Of Form).Any(Function(o) o.Modal AndAlso o IsNot f) Then
-                                      If ticks < 50 Then Return False
+                                      If ticks < pressedAt + 50 Then Return False
                                       shown = "stuck"   ' thrown to unwind the open windows
                                       Throw New Xunit.Sdk.XunitException("the print did not finish")
                                   End If
