@@ -35,7 +35,7 @@ rm -f "$results"
 export MONO_IOMAP=all
 export SMARTCAT_MAIL_LOG=/tmp/smartcat-mail-test.log
 rm -f "$SMARTCAT_MAIL_LOG"
-stubs/mail/with-mail-sink.sh xvfb-run -a -s "-screen 0 1280x1024x24" mono "$runner" "$out/Smartcat.Tests.dll" -nologo -noshadow -appdomains denied -xml "$results"
+stubs/mail/with-mail-sink.sh xvfb-run -a -s "-noreset -screen 0 1280x1024x24" mono "$runner" "$out/Smartcat.Tests.dll" -nologo -noshadow -appdomains denied -xml "$results"
 rc=$?
 [ -f "$SMARTCAT_MAIL_LOG.pid" ] && kill "$(cat "$SMARTCAT_MAIL_LOG.pid")" 2>/dev/null && rm -f "$SMARTCAT_MAIL_LOG.pid"
 

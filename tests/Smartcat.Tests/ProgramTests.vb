@@ -39,6 +39,16 @@ Public Class ProgramTests
         Return If(File.Exists(p), File.ReadAllText(p, Encoding.GetEncoding("shift_jis")), "")
     End Function
 
+    ''' <summary>The X windows shown whose title holds the screen's "Cat" (xdotool matches the title's ASCII part only).</summary>
+    Private Shared Function ShownScreens() As String()
+        Dim search As New ProcessStartInfo("xdotool", "search --onlyvisible --name Cat") With {.UseShellExecute = False, .RedirectStandardOutput = True}
+        Using p = Process.Start(search)
+            Dim ids = p.StandardOutput.ReadToEnd().Split({ControlChars.Lf}, StringSplitOptions.RemoveEmptyEntries)
+            p.WaitForExit()
+            Return ids
+        End Using
+    End Function
+
     Private Shared Function WaitFor(condition As Func(Of Boolean), seconds As Integer) As Boolean
         Dim limit = Date.Now.AddSeconds(seconds)
         While Not condition()
@@ -57,11 +67,14 @@ Public Class ProgramTests
         If Not File.Exists(launcher) Then File.Copy(mono, launcher)
         Process.Start("chmod", "+x """ & launcher & """").WaitForExit()
         Dim before = TodayLog().Length
+        Dim windowsBefore = ShownScreens()
         Dim info As New ProcessStartInfo(launcher, "NorrotoSsSmartcat.exe") With {.WorkingDirectory = Folder, .UseShellExecute = False}
         Dim first As Process = Process.Start(info)
         Dim second As Process = Nothing
         Try
-            Assert.True(WaitFor(Function() TodayLog().Length > before AndAlso TodayLog().Substring(before).Contains("起動処理開始しました。"), 60))
+            ' the second copy starts once the first shows its screen, so that the first is past its count
+            Assert.True(WaitFor(Function() ShownScreens().Except(windowsBefore).Any(), 60))
+            Assert.Contains("起動処理開始しました。", TodayLog().Substring(before))
             Assert.Contains("バージョン : 1.0.0.0", TodayLog().Substring(before))
             second = Process.Start(info)
             Assert.True(WaitFor(Function() TodayLog().Substring(before).Contains("既に起動しています。"), 60))
