@@ -208,7 +208,7 @@ Public Class CrystalReportTests
     ''' <summary>Moves the X pointer onto the control's point and sends the xdotool actions there.</summary>
     Private Shared Sub PointerAt(c As Control, p As Point, actions As String)
         Dim at = c.PointToScreen(p)
-        Process.Start("xdotool", "mousemove " & at.X & " " & at.Y & " " & actions).WaitForExit()
+        Xdo.Run("mousemove " & at.X & " " & at.Y & " " & actions)
     End Sub
 
     <Theory>

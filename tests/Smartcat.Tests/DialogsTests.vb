@@ -12,11 +12,14 @@ Imports ZenneNo.Print
 ''' search key reads the live Ctrl state), while the test's own thread keeps pumping messages.
 ''' </summary>
 Friend NotInheritable Class Xdo
-    Public Shared Sub Run(args As String)
-        Using p = Process.Start(New ProcessStartInfo("xdotool", args) With {.UseShellExecute = False})
+    ''' <summary>Runs xdotool with the arguments and returns what it prints.</summary>
+    Public Shared Function Run(args As String) As String
+        Using p = Process.Start(New ProcessStartInfo("xdotool", args) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+            Dim output = p.StandardOutput.ReadToEnd()
             p.WaitForExit()
+            Return output
         End Using
-    End Sub
+    End Function
 
     ''' <summary>Gives the control's window the X focus and presses the keys (xdotool key names).</summary>
     Public Shared Sub Keys(c As Control, keyNames As String)

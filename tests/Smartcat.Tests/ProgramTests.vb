@@ -41,12 +41,7 @@ Public Class ProgramTests
 
     ''' <summary>The X windows shown whose title holds the screen's "Cat" (xdotool matches the title's ASCII part only).</summary>
     Private Shared Function ShownScreens() As String()
-        Dim search As New ProcessStartInfo("xdotool", "search --onlyvisible --name Cat") With {.UseShellExecute = False, .RedirectStandardOutput = True}
-        Using p = Process.Start(search)
-            Dim ids = p.StandardOutput.ReadToEnd().Split({ControlChars.Lf}, StringSplitOptions.RemoveEmptyEntries)
-            p.WaitForExit()
-            Return ids
-        End Using
+        Return Xdo.Run("search --onlyvisible --name Cat").Split({ControlChars.Lf}, StringSplitOptions.RemoveEmptyEntries)
     End Function
 
     Private Shared Function WaitFor(condition As Func(Of Boolean), seconds As Integer) As Boolean
