@@ -137,7 +137,7 @@ Public Class MyPostgresManager
             ' connection file is found there. From here on, pathXml holds the chosen connection
             ' text file, not the XML.
             If File.Exists(pathXml) Then
-                Using stream = New FileStream(pathXml, FileMode.Open)
+                Using stream = New FileStream(pathXml, FileMode.Open, FileAccess.Read)
                     Dim data As WkEntityConfigFile
                     data = serializer.Deserialize(stream)
                     stream.Close()
@@ -174,7 +174,7 @@ Public Class MyPostgresManager
                         Dim cons() As String = line.Split(New Char() {";"c})
                         For index As Integer = 0 To cons.Length - 2
                             Dim param As String = cons(index)
-                            Dim paramCopy() As String = param.Split(New Char() {"="c})
+                            Dim paramCopy() As String = param.Split(New Char() {"="c}, 2)
                             lastConStr += paramCopy(0) & "="
                             ' Only the key spelled exactly "Password" is decrypted. If decryption
                             ' fails, the stored text is used as is, so a plain password still
