@@ -54,8 +54,8 @@ Namespace Forms
             ' This is a substring match through Like. An empty printerName becomes "**", which
             ' matches every installed printer, and the first one is taken.
             Dim hgc As IEnumerable(Of Object) = (From p In PrinterSettings.InstalledPrinters Where p.ToString Like "*" & printerName & "*")
-            ' If nothing matches, this block is skipped but the settings are still saved as they
-            ' stand.
+            ' If nothing matches, nothing is saved, so a later call can still write the
+            ' defaults.
             If hgc IsNot Nothing AndAlso hgc.Any Then
                 Using dm As New PrintDocument
                     dm.PrinterSettings.PrinterName = hgc.First.ToString
@@ -114,6 +114,8 @@ Namespace Forms
 
                     _readPrintSetting.MyPaperUseMargin = True
                 End Using
+            Else
+                Return
             End If
             ' 印刷設定を保存
             SharedIO.XmlSerialize(Me.MyPrintSettingFullPath(), GetType(CrystalReportPrintSetting), _readPrintSetting)
