@@ -276,8 +276,8 @@ Namespace Manager.DatabaseEntityManagerBase
         ' MAX（汎用キー）取得。NULLの場合0を返す
         '------------------------------------------------------------------------------------------------------------
         Public Function GetMaxHanyoKey(strHanyoCode As String) As String
-            ' Returns the largest hanyo_key under strHanyoCode as text, or "0" when the reader
-            ' reports no row.
+            ' Returns the largest hanyo_key under strHanyoCode as text, or "0" when no key
+            ' exists for it.
             Dim KEY As String = "0"     ' 返却キー
 
             ' 最新レコードを取得
@@ -297,6 +297,9 @@ Namespace Manager.DatabaseEntityManagerBase
                 rowReader.Read()
 
                 KEY = rowReader.ItemStr("maxKey")
+                If String.IsNullOrEmpty(KEY) Then
+                    KEY = "0"
+                End If
             End Using
 
             Return KEY
