@@ -1203,8 +1203,8 @@ L_ConnectEnd:
 
         '***作業用フォルダ作成***
         If Not getInfoUtility.CreateWorkFolder(Me.WorkDirectoryKanriBat(), Me._KekkaFileName) Then
-            ' Returns an empty string, never Nothing, when the work folder cannot be created.
-            Return zipFileFullPath
+            ' Throws when the work folder cannot be created, so the caller reports the failure.
+            Throw New Exception("作業用フォルダの作成に失敗しました。" & Me.WorkDirectoryKanriBat())
         End If
 
         ' 24 matches the 24 argument-less WaitWindowSetPgBarMaximum calls below, one after each
@@ -1396,6 +1396,7 @@ L_ConnectEnd:
                 LogMessageUtility.InfoMessage("mailtoのレジストリキーが存在しないのでメーラー起動をキャンセルしました", False)
                 Return
             End If
+            regKey.Close()
         Catch ex As System.Exception
             LogMessageUtility.ErrorMessage("レジストリ参照で例外が発生したのでメーラー起動をキャンセルしました", False)
             LogMessageUtility.ErrorMessage(LogMessageUtility.GetBaseExceptionInfo(ex, ""), False)
@@ -1410,18 +1411,17 @@ L_ConnectEnd:
 
         '件名      
         sendParam.Append("?subject=")
-        sendParam.Append(GetMailSubject())
+        sendParam.Append(Uri.EscapeDataString(GetMailSubject()))
 
         '本文設定
         sendParam.Append("&body=")
-        sendParam.Append(GetMailBody())
+        sendParam.Append(Uri.EscapeDataString(GetMailBody()))
 
         LogMessageUtility.InfoMessage("メーラー起動パラメータ: " & sendParam.ToString(), False)
         Try
-            ' EscapeUriString encodes spaces, line breaks and non-ASCII text but leaves '&', '?'
-            ' and '#' as they are. Those characters in the company name or body would cut the
-            ' subject or body short.
-            System.Diagnostics.Process.Start(Uri.EscapeUriString(sendParam.ToString()))
+            ' Subject and body are already encoded with EscapeDataString, so '&', '?' and '#'
+            ' in the company name or body stay part of the text.
+            System.Diagnostics.Process.Start(sendParam.ToString())
         Catch ex As System.ComponentModel.Win32Exception
             LogMessageUtility.ErrorMessage(LogMessageUtility.GetBaseExceptionInfo(ex, ""), False)
         Catch ex As System.Exception
