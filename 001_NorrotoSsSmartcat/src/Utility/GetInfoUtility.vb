@@ -98,7 +98,7 @@ Public Class GetInfoUtility
 
     ''' <summary>
     ''' Standard output is read to the end before WaitForExit. With an empty outFilename the output
-    ''' is not read or saved. Returns True whenever the process starts; the exit code is not
+    ''' is read but not saved. Returns True whenever the process starts; the exit code is not
     ''' checked.
     ''' </summary>
     Private Function execShell(ByVal wkFileName As String, _
@@ -117,7 +117,9 @@ Public Class GetInfoUtility
         '実行
         Using MyProcess As Process = Process.Start(pInfo)
             Dim wkText As String
+            MyProcess.BeginErrorReadLine()
             If outFilename = "" Then
+                MyProcess.StandardOutput.ReadToEnd()
             Else
                 wkText = MyProcess.StandardOutput.ReadToEnd
                 WriteText(outFilename, wkText)
@@ -273,8 +275,11 @@ Public Class GetInfoUtility
 
         ' psql must run between writing the pgpass file and DeletePgpass, which also restores any
         ' pgpass file that existed before.
-        execShell(pgExePath, argsBuilder.ToString(), "")
-        PostgresUtility.DeletePgpass(tmpFilename)
+        Try
+            execShell(pgExePath, argsBuilder.ToString(), "")
+        Finally
+            PostgresUtility.DeletePgpass(tmpFilename)
+        End Try
         getInfoSQL = True
     End Function
     'Csvレコード出力
@@ -342,14 +347,15 @@ Public Class GetInfoUtility
         ' SQL logging is turned off and its path pointed at Data while the export runs, then
         ' restored afterwards.
         Dim logMode As AbstractDataBaseManager.SqlLogExportModeList = SharedInfo.MyDatabase.SqlLogExportMode
-        Dim logFilePath As String = ""
-        Dim logFileName As String = ""
+        Dim logFilePath As String = SharedInfo.MyDatabase.SqlLogFilePath
+        Dim logFileName As String = SharedInfo.MyDatabase.SqlLogFileName
         If SharedInfo.MyDatabase.SqlLogFileName Is Nothing Then
         Else
             logFilePath = SharedInfo.MyDatabase.SqlLogFilePath
             logFileName = SharedInfo.MyDatabase.SqlLogFileName
         End If
 
+        Try
         SharedInfo.MyDatabase.SqlLogExportMode = AbstractDataBaseManager.SqlLogExportModeList.Disabled
 
 
@@ -359,7 +365,7 @@ Public Class GetInfoUtility
         Dim strSql As String
         strSql = "SELECT * FROM " & tname
 
-        Dim reader As AbstractDataReader = SharedInfo.MyDatabase.ExecuteReader(strSql)
+        Using reader As AbstractDataReader = SharedInfo.MyDatabase.ExecuteReader(strSql)
         Dim s As String
         Using testWriter As New ExportCsvWriter
             testWriter.IsEncircle = False
@@ -374,13 +380,13 @@ Public Class GetInfoUtility
                 testWriter.WriteFieldEnd()
             Loop
         End Using
+        End Using
 
-        SharedInfo.MyDatabase.SqlLogExportMode = logMode
-        If SharedInfo.MyDatabase.SqlLogFileName Is Nothing Then
-        Else
+        Finally
+            SharedInfo.MyDatabase.SqlLogExportMode = logMode
             SharedInfo.MyDatabase.SqlLogFilePath = logFilePath
             SharedInfo.MyDatabase.SqlLogFileName = logFileName
-        End If
+        End Try
 
 
     End Function
