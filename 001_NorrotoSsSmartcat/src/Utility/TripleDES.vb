@@ -11,8 +11,8 @@ Namespace Utility
     ''- Encrypt a file using the supplied triple DES key
     Public Shared Sub EncryptData(ByVal inName As String, ByVal outName As String, ByVal tdesKey As Byte(), ByVal tdesIV As Byte())
       '' Create the file streams to handle the input and output files.
-      Dim fin As New FileStream(inName, FileMode.Open, FileAccess.Read)
-      Dim fout As New FileStream(outName, FileMode.OpenOrCreate, FileAccess.Write)
+      Using fin As New FileStream(inName, FileMode.Open, FileAccess.Read)
+      Using fout As New FileStream(outName, FileMode.OpenOrCreate, FileAccess.Write)
       fout.SetLength(0)
 
       '' Create variables to help with read and write.
@@ -28,7 +28,7 @@ Namespace Utility
       Dim tdes As TripleDESCryptoServiceProvider = New TripleDESCryptoServiceProvider
 
       '' Create the writer for output.
-      Dim encStream As CryptoStream = New CryptoStream(fout, tdes.CreateEncryptor(tdesKey, tdesIV), CryptoStreamMode.Write)
+      Using encStream As CryptoStream = New CryptoStream(fout, tdes.CreateEncryptor(tdesKey, tdesIV), CryptoStreamMode.Write)
 
       Console.WriteLine("Encrypting...")
       '' Read from the input file, then encrypt and write to the output file.
@@ -42,6 +42,9 @@ Namespace Utility
       encStream.Close()
       fin.Close()
       fout.Close()
+      End Using
+      End Using
+      End Using
     End Sub 'EncryptData
 
     ''-------------------------------------------------------
@@ -50,8 +53,8 @@ Namespace Utility
     Public Shared Sub DecryptData(ByVal inName As String, ByVal outName As String, ByVal tdesKey As Byte(), ByVal tdesIV() As Byte)
 
       '' Create the file streams to handle the input and output files.
-      Dim fin As New FileStream(inName, FileMode.Open, FileAccess.Read)
-      Dim fout As New FileStream(outName, FileMode.OpenOrCreate, FileAccess.Write)
+      Using fin As New FileStream(inName, FileMode.Open, FileAccess.Read)
+      Using fout As New FileStream(outName, FileMode.OpenOrCreate, FileAccess.Write)
       fout.SetLength(0)
 
       '' Create variables to help with read and write.
@@ -81,6 +84,8 @@ Namespace Utility
       encStream.Close()
       fin.Close()
       fout.Close()
+      End Using
+      End Using
     End Sub 'DecryptData
 
     Public Shared Function GetTDesKey() As Byte()
@@ -214,8 +219,8 @@ Namespace Utility
     End Function
     Public Shared Function EncryptString(ByVal inValue As String, Optional ByVal tdesKey As Byte() = Nothing, Optional ByVal tdesIV As Byte() = Nothing) As String
       Dim encVal As String = ""
-      tdesKey = GetTDesKey()
-      tdesIV = GetTDesIV()
+      If tdesKey Is Nothing Then tdesKey = GetTDesKey()
+      If tdesIV Is Nothing Then tdesIV = GetTDesIV()
 
       Dim bytesToEncrypt() As Byte = System.Text.Encoding.UTF8.GetBytes(inValue)
 
@@ -250,8 +255,8 @@ Namespace Utility
     End Function
     Public Shared Function DecryptString(ByVal inValue As String, Optional ByVal tdesKey As Byte() = Nothing, Optional ByVal tdesIV As Byte() = Nothing) As String
       Dim decVal As String = ""
-      tdesKey = GetTDesKey()
-      tdesIV = GetTDesIV()
+      If tdesKey Is Nothing Then tdesKey = GetTDesKey()
+      If tdesIV Is Nothing Then tdesIV = GetTDesIV()
 
       Dim encLen As Integer = CInt(inValue.Length / 2)
       Dim encVal(encLen - 1) As Byte
