@@ -14,7 +14,11 @@ Namespace Collections
                 Return MyBase.Item(key)
             End Get
             Set(ByVal value As TValue)
-                MyBase.Item(key) = value
+                If MyBase.ContainsKey(key) Then
+                    MyBase.Item(key) = value
+                Else
+                    Me.Add(key, value)
+                End If
             End Set
         End Property
 
