@@ -793,55 +793,55 @@ Public Class DateControlExBase
             Dim cnt As Integer = 0
             Select Case _propertyFormat
                 Case PropertyFormatList.AllSlashFormat, PropertyFormatList.GetUnFormatSetSlashFormat
-                    If txtYear.Visible Then
+                    If IsFieldShown(txtYear) Then
                         txtYear.Text = value.Substring(cnt, 4)
                         cnt += 5
                     End If
 
-                    If txtMonth.Visible Then
+                    If IsFieldShown(txtMonth) Then
                         txtMonth.Text = value.Substring(cnt, 2)
                         cnt += 3
                     End If
 
-                    If txtDay.Visible Then
+                    If IsFieldShown(txtDay) Then
                         txtDay.Text = value.Substring(cnt, 2)
                         cnt += 3
                     End If
 
-                    If txtHour.Visible Then
+                    If IsFieldShown(txtHour) Then
                         txtHour.Text = value.Substring(cnt, 2)
                         cnt += 3
                     End If
 
-                    If txtMinute.Visible Then
+                    If IsFieldShown(txtMinute) Then
                         txtMinute.Text = value.Substring(cnt, 2)
                         cnt += 3
                     End If
 
                 Case PropertyFormatList.AllUnFormat, PropertyFormatList.GetSlashFormatSetUnFormat
-                    If txtYear.Visible Then
+                    If IsFieldShown(txtYear) Then
                         ' Without separators the offsets are the running field widths, so
                         ' "YYYYMMDDHHMM" is read at 0, 4, 6, 8 and 10.
                         txtYear.Text = value.Substring(cnt, 4)
                         cnt += 4
                     End If
 
-                    If txtMonth.Visible Then
+                    If IsFieldShown(txtMonth) Then
                         txtMonth.Text = value.Substring(cnt, 2)
                         cnt += 2
                     End If
 
-                    If txtDay.Visible Then
+                    If IsFieldShown(txtDay) Then
                         txtDay.Text = value.Substring(cnt, 2)
                         cnt += 2
                     End If
 
-                    If txtHour.Visible Then
+                    If IsFieldShown(txtHour) Then
                         txtHour.Text = value.Substring(cnt, 2)
                         cnt += 2
                     End If
 
-                    If txtMinute.Visible Then
+                    If IsFieldShown(txtMinute) Then
                         txtMinute.Text = value.Substring(cnt, 2)
                         cnt += 2
                     End If
@@ -857,33 +857,49 @@ Public Class DateControlExBase
             Case PropertyFormatList.AllSlashFormat, PropertyFormatList.GetSlashFormatSetUnFormat
                 ' Hidden boxes are left out, and a separator is added only once some text exists,
                 ' so an hour-minute layout yields "HH:MM" with no leading space.
-                If txtYear.Visible Then result &= txtYear.Text
-                If txtMonth.Visible Then
+                If IsFieldShown(txtYear) Then result &= txtYear.Text
+                If IsFieldShown(txtMonth) Then
                     If result.Length <> 0 Then result &= "/"
                     result &= txtMonth.Text
                 End If
-                If txtDay.Visible Then
+                If IsFieldShown(txtDay) Then
                     If result.Length <> 0 Then result &= "/"
                     result &= txtDay.Text
                 End If
-                If txtHour.Visible Then
+                If IsFieldShown(txtHour) Then
                     If result.Length <> 0 Then result &= " "
                     result &= txtHour.Text
                 End If
-                If txtMinute.Visible Then
+                If IsFieldShown(txtMinute) Then
                     If result.Length <> 0 Then result &= ":"
                     result &= txtMinute.Text
                 End If
 
             Case PropertyFormatList.AllUnFormat, PropertyFormatList.GetUnFormatSetSlashFormat
-                If txtYear.Visible Then result &= txtYear.Text
-                If txtMonth.Visible Then result &= txtMonth.Text
-                If txtDay.Visible Then result &= txtDay.Text
-                If txtHour.Visible Then result &= txtHour.Text
-                If txtMinute.Visible Then result &= txtMinute.Text
+                If IsFieldShown(txtYear) Then result &= txtYear.Text
+                If IsFieldShown(txtMonth) Then result &= txtMonth.Text
+                If IsFieldShown(txtDay) Then result &= txtDay.Text
+                If IsFieldShown(txtHour) Then result &= txtHour.Text
+                If IsFieldShown(txtMinute) Then result &= txtMinute.Text
         End Select
 
         Return result
+    End Function
+
+    Private Function IsFieldShown(ByVal txtCtrl As Control) As Boolean
+        ' Decided by DisplayFormat alone, so the answer holds even while the form is not shown.
+        Select Case _displayFormat
+            Case DisplayFormatList.JpnYmdHm, DisplayFormatList.SlsYmdHm
+                Return True
+            Case DisplayFormatList.JpnYmd, DisplayFormatList.SlsYmd
+                Return txtCtrl Is txtYear OrElse txtCtrl Is txtMonth OrElse txtCtrl Is txtDay
+            Case DisplayFormatList.JpnYm, DisplayFormatList.SlsYm
+                Return txtCtrl Is txtYear OrElse txtCtrl Is txtMonth
+            Case DisplayFormatList.JpnMd, DisplayFormatList.SlsMd
+                Return txtCtrl Is txtMonth OrElse txtCtrl Is txtDay
+            Case Else
+                Return txtCtrl Is txtHour OrElse txtCtrl Is txtMinute
+        End Select
     End Function
 
     Private Function MyForm() As Forms.FormExBase
