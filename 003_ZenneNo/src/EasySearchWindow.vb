@@ -106,7 +106,7 @@ Public Class EasySearchWindow
             'キーワードのTextBoxに入力のある項目すべてを比較してみる
             For Each item As KeyWordItems In _keyWordItemList
                 If item.ParamItem.IsKeyWordMember Then
-                    Dim ret As String = Utility.SharedReflection.GetProperty(obj, item.ParamItem.DataPropertyName).ToString()
+                    Dim ret As String = Convert.ToString(Utility.SharedReflection.GetProperty(obj, item.ParamItem.DataPropertyName))
                     ret = Utility.SharedFormat.SearchFormatString(ret)
                     ' Both sides pass through SearchFormatString. VB Like treats ?, # and [ in the
                     ' keyword as pattern characters.
@@ -266,7 +266,7 @@ Public Class EasySearchWindow
         If TypeOf _esParams.SearchDataSource Is BindingSource Then
             ' A BindingSource is unwrapped to its DataSource, which must be an IList. Any other
             ' type leaves the list Nothing, and Load then closes.
-            _paramDataSource = CType(CType(_esParams.SearchDataSource, BindingSource).DataSource, IList)
+            _paramDataSource = TryCast(CType(_esParams.SearchDataSource, BindingSource).DataSource, IList)
         ElseIf TypeOf _esParams.SearchDataSource Is IList Then
             _paramDataSource = DirectCast(_esParams.SearchDataSource, IList)
         End If
