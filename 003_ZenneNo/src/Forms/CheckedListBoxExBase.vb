@@ -80,8 +80,11 @@ Public Class CheckedListBoxExBase
             ' The base value is set before the event, so handlers read the new state. Overloads
             ' hides the base member by signature, so setting Enabled through a Control reference
             ' raises no event.
+            ' MyBase.Enabled also reads the parent's state, so the value is always set and only
+            ' the event is left out when the value reads the same.
+            Dim isChanged As Boolean = (MyBase.Enabled <> value)
             MyBase.Enabled = value
-            OnEnabledAnyChanged(New EventArgs)
+            If isChanged Then OnEnabledAnyChanged(New EventArgs)
         End Set
     End Property
 
