@@ -632,6 +632,7 @@ Public Class DataGridViewComboBoxColumnExBase
         dataGridViewColumn.MultiColumnSetting3 = Me.MultiColumnSetting3
         dataGridViewColumn.MultiColumnSetting4 = Me.MultiColumnSetting4
         dataGridViewColumn.DropDownStyle = Me.DropDownStyle
+        dataGridViewColumn.ShowSearchIcon = Me.ShowSearchIcon
         dataGridViewColumn.ControlSearchMode = Me.ControlSearchMode
         ' EasySearchParams is read-only, so the write-only SetEasySearchParams is used to hand it
         ' to the copy.
