@@ -276,7 +276,7 @@ Namespace Forms.DataGridViewColumn
 
         <System.ComponentModel.Category("Extend - 動作")> _
              <System.ComponentModel.Browsable(True)> _
-             <System.ComponentModel.DefaultValue(True)> _
+             <System.ComponentModel.DefaultValue("")> _
              <System.ComponentModel.Description("自動行削除で未入力と判断される値を設定してください。")> _
              Public Property IsJudgeDeleteEmptyValue() As String Implements IDeleteEmptyRows.IsJudgeDeleteEmptyValue
             Get
@@ -863,6 +863,7 @@ Namespace Forms.DataGridViewColumn
                                         SharedReflection.SetProperty(newRec, col.DataPropertyName, calendarWin.SelectDateToString)
                                         bs.EndEdit()
                                         dgv.EndEdit()
+                                        dgv.OnDefaultValuesNeededForce(currentCellAddress.Y)
 
                                         dgv.CurrentCell = dgv.Item(currentCellAddress.X, currentCellAddress.Y)
 
@@ -1011,6 +1012,7 @@ Namespace Forms.DataGridViewColumn
             dc.IsUniqueInput = Me.IsUniqueInput
             dc.AlignmentHead = Me.AlignmentHead
             dc.AlignmentRows = Me.AlignmentRows
+            dc.ShowSearchIcon = Me.ShowSearchIcon
             dc.ControlSearchMode = Me.ControlSearchMode
             ' EasySearchParams is read-only, so the protected write-only setter is the only way to
             ' assign it on the clone.
