@@ -1175,13 +1175,13 @@ Public Class DataGridViewExBase
                 End If
             End If
 
-            Dim befRowInfo As DataGridViewRow = Me.CurrentRow
+            Dim befRowInfo As DataGridViewRow = Me.Rows(index)
             Dim isDeleted As Boolean = False
 
             ' isDeleted holds True when the removal is to be cancelled.
             If isEvent Then
 
-                Dim userDeletingArgs As New UserPreDeletingRowEventArgs(Me.CurrentRow)
+                Dim userDeletingArgs As New UserPreDeletingRowEventArgs(Me.Rows(index))
                 userDeletingArgs.Cancel = isDeleted
                 RaiseEvent UserPreDeletingRow(Me, userDeletingArgs)
                 isDeleted = userDeletingArgs.Cancel
@@ -1195,12 +1195,14 @@ Public Class DataGridViewExBase
             ' MyBase.OnUserDeletingRow is called rather than the override, so subscribers get
             ' UserDeletingRow without the override asking for confirmation a second time.
             If isEvent Then
-                Dim rowCancelArgs As New DataGridViewRowCancelEventArgs(Me.CurrentRow)
+                Dim rowCancelArgs As New DataGridViewRowCancelEventArgs(Me.Rows(index))
                 rowCancelArgs.Cancel = isDeleted
                 MyBase.OnUserDeletingRow(rowCancelArgs)
                 If rowCancelArgs.Cancel Then
                     Return False
                 End If
+            ElseIf isDeleted Then
+                Return False
             End If
 
             Me.Rows.RemoveAt(index)
@@ -1434,6 +1436,7 @@ Public Class DataGridViewExBase
 
                 If rowIndex >= Me.RowCount - 1 Then Return False
                 Me.CurrentCell = Me.Item(colIndex, rowIndex + 1)
+                Return True
 
             Case Is = CellMoveModeType.NoMove
 
@@ -1465,6 +1468,7 @@ Public Class DataGridViewExBase
 
                 If rowIndex <= 0 Then Return False
                 Me.CurrentCell = Me.Item(colIndex, rowIndex - 1)
+                Return True
 
             Case Is = CellMoveModeType.NoMove
 
@@ -2005,6 +2009,10 @@ Public Class DataGridViewExBase
             If _isExportHeader Then
                 For c As Integer = 0 To Me.ColumnCount - 1
                     If Me.Columns(c).Visible = False Then Continue For
+                    If Not TypeOf (Me.Columns(c)) Is DataGridViewTextBoxColumn _
+                        AndAlso Not TypeOf (Me.Columns(c)) Is DataGridViewComboBoxColumn _
+                        AndAlso Not TypeOf (Me.Columns(c)) Is DataGridViewCheckBoxColumn _
+                        Then Continue For
                     csvWriter.WriteFieldAppend(Me.Columns(c).HeaderText)
                 Next
                 csvWriter.WriteFieldEnd()
@@ -2561,7 +2569,8 @@ Public Class DataGridViewExBase
                             Return True
                         End If
 
-                        ' The typed text of an editable combo is taken before EndEdit, so
+                        ' For an editable combo, the value of the selected item whose text matches
+                        ' the typed text, or else the typed text, is taken before EndEdit, so
                         ' MyErrorCheckForComboBox can compare it with the committed value. A
                         ' difference means the text did not match a list item.
                         Dim iValue As Object = Me.CurrentCell.Value
@@ -2569,6 +2578,7 @@ Public Class DataGridViewExBase
                             Dim cmb As ComboBox = DirectCast(Me.EditingControl, ComboBox)
                             If cmb.DropDownStyle <> ComboBoxStyle.DropDownList Then
                                 iValue = cmb.Text
+                                If cmb.SelectedIndex >= 0 AndAlso cmb.SelectedValue IsNot Nothing AndAlso cmb.GetItemText(cmb.SelectedItem) = cmb.Text Then iValue = cmb.SelectedValue
                             End If
                         End If
 
@@ -2980,15 +2990,15 @@ Public Class DataGridViewExBase
 
             Case Is = DataGridViewColumn.DataGridViewTextBoxColumnExBase.ErrorCheckTypeList.NarrowChar
                 Dim narrowChr As String = iChr
-                ' With IsAutoCast the key is converted to its narrow form, and that form replaces
-                ' the typed character.
+                ' With IsAutoCast the key is converted to its narrow form, and a single-character
+                ' form replaces the typed character; a longer one is left to the text change handler.
                 If col.IsAutoCast Then
                     narrowChr = StrConv(iChr, vbNarrow)
                 End If
                 If Core.Utility.SharedCheck.IsNarrowChar(narrowChr) = False Then
                     Return True
                 Else
-                    If iChr <> narrowChr Then
+                    If iChr <> narrowChr AndAlso narrowChr.Length = 1 Then
                         e.KeyChar = Char.Parse(narrowChr)
                     End If
                 End If
