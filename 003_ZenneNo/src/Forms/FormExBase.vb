@@ -312,7 +312,7 @@ Public Class FormExBase
     End Property
     '''<summary>各コントロールで使用する検索画面の呼び出し補助キー(Altキー)を使用する場合は true を指定します</summary>
     <Category("Extend - 検索"), _
-     DefaultValue(True), _
+     DefaultValue(False), _
      Browsable(True), _
      Description("各コントロールで使用する検索画面の呼び出し補助キー(Alt)を使用する場合はTrueを設定します。")> _
     Public Property ControlSearchUseAltKey() As Boolean
@@ -325,7 +325,7 @@ Public Class FormExBase
     End Property
     '''<summary>各コントロールで使用する検索画面の呼び出し補助キー(Shiftキー)を使用する場合は true を指定します</summary>
     <Category("Extend - 検索"), _
-     DefaultValue(True), _
+     DefaultValue(False), _
      Browsable(True), _
      Description("各コントロールで使用する検索画面の呼び出し補助キー(Shift)を使用する場合はTrueを設定します。")> _
     Public Property ControlSearchUseShiftKey() As Boolean
@@ -1141,7 +1141,11 @@ Public Class FormExBase
     ''' </summary>
     Public Shadows Sub Close()
         _isUserClose = False
-        MyBase.Close()
+        Try
+            MyBase.Close()
+        Finally
+            _isUserClose = True
+        End Try
     End Sub
 #End Region
 
@@ -1479,7 +1483,7 @@ Public Class FormExBase
         End If
 
         'アクティブコントロール以外にエラーを発生する事は禁止する
-        If Not ActiveControl.Equals(e.ErrorControl) Then
+        If ActiveControl Is Nothing OrElse Not ActiveControl.Equals(e.ErrorControl) Then
             'アクティブコントロールでない場合、コントロール毎設定されうるエラーを停止する
             Exit Sub
         End If
