@@ -720,11 +720,11 @@ Namespace Forms
                         Select Case _labelStringDrawControlMode
                             Case LabelStringDrawControlModeList.WordWrap
                                 ' This mode does not wrap. It removes characters from the end one
-                                ' at a time until the measured width is at most rect.Width -
-                                ' rect.X. That is why the property description asks for left
+                                ' at a time until the measured width is at most rect.Width.
+                                ' That is why the property description asks for left
                                 ' alignment: the start of the text is kept. Each removed character
                                 ' costs one MeasureString call.
-                                Do Until (g.MeasureString(drawText, Me.Font).Width <= rect.Width - rect.X)
+                                Do Until (g.MeasureString(drawText, Me.Font).Width <= rect.Width)
                                     ' This stops on an empty string. Without it, Remove(-1) would
                                     ' throw when even an empty measurement does not fit.
                                     If drawText.Length = 0 Then
@@ -856,6 +856,7 @@ Namespace Forms
                             e.Graphics.DrawPath(p, ps)
                         End Using
                     End If
+                    ps.Dispose()
                 Case LabelFillModeList.WebGradation
                     ' Gradation splits the shape at half height. The top half fills BackColorA→B
                     ' and is outlined BorderColorA→B. The bottom half fills BackColorC→D and is
@@ -863,6 +864,7 @@ Namespace Forms
                     Dim dRectTop As New RectangleF(dRect.X, dRect.Y, dRect.Width, dRect.Height / 2)
                     Dim ps = SharedGraphics.CreatePathCircleRectLForTop(dRectTop, True)
                     MyFillPathGradient(e.Graphics, ps, mpw.BackColorA, mpw.BackColorB)
+                    ps.Dispose()
                     ps = SharedGraphics.CreatePathCircleRectLForTop(dRectTop, False)
                     If PatternBorderSizeA - 1 >= 0 Then
                         ' The border gradient spans from the origin to the far corner of the top
@@ -881,13 +883,16 @@ Namespace Forms
                         dRectBottom.Y -= 1
                         dRectBottom.Height += 1
                     End If
+                    ps.Dispose()
                     ps = SharedGraphics.CreatePathCircleRectLForBottom(dRectBottom, True)
                     MyFillPathGradient(e.Graphics, ps, mpw.BackColorC, mpw.BackColorD)
+                    ps.Dispose()
                     ps = SharedGraphics.CreatePathCircleRectLForBottom(dRectBottom, False)
                     If PatternBorderSizeA - 1 >= 0 Then
                         Dim bufctl As New RectangleF(dRectBottom.X, dRectBottom.Y, dRectBottom.Width + dRectBottom.X, dRectBottom.Height + dRectBottom.Y)
                         MyDrawPathGradient(e.Graphics, bufctl, ps, mpw.BorderColorC, mpw.BorderColorD)
                     End If
+                    ps.Dispose()
             End Select
             If isMark Then
                 Using b As New SolidBrush(mpw.BackColorB)
@@ -942,10 +947,12 @@ Namespace Forms
                             e.Graphics.DrawPath(p, ps)
                         End Using
                     End If
+                    ps.Dispose()
                 Case LabelFillModeList.WebGradation
                     Dim dRectTop As New RectangleF(dRect.X, dRect.Y, dRect.Width, dRect.Height / 2)
                     Dim ps = SharedGraphics.CreatePathCircleRectRForTop(dRectTop, True)
                     MyFillPathGradient(e.Graphics, ps, mpw.BackColorA, mpw.BackColorB)
+                    ps.Dispose()
                     ps = SharedGraphics.CreatePathCircleRectRForTop(dRectTop, False)
                     If PatternBorderSizeA - 1 >= 0 Then
                         Dim bufctl As New RectangleF(0, 0, dRectTop.Width + dRectTop.X, dRectTop.Height + dRectTop.Y)
@@ -956,13 +963,16 @@ Namespace Forms
                         dRectBottom.Y -= 1
                         dRectBottom.Height += 1
                     End If
+                    ps.Dispose()
                     ps = SharedGraphics.CreatePathCircleRectRForBottom(dRectBottom, True)
                     MyFillPathGradient(e.Graphics, ps, mpw.BackColorC, mpw.BackColorD)
+                    ps.Dispose()
                     ps = SharedGraphics.CreatePathCircleRectRForBottom(dRectBottom, False)
                     If PatternBorderSizeA - 1 >= 0 Then
                         Dim bufctl As New RectangleF(dRectBottom.X, dRectBottom.Y, dRectBottom.Width + dRectBottom.X, dRectBottom.Height + dRectBottom.Y)
                         MyDrawPathGradient(e.Graphics, bufctl, ps, mpw.BorderColorC, mpw.BorderColorD)
                     End If
+                    ps.Dispose()
             End Select
             If isMark Then
                 Using b As New SolidBrush(mpw.BackColorB)
@@ -1013,10 +1023,12 @@ Namespace Forms
                             e.Graphics.DrawPath(p, ps)
                         End Using
                     End If
+                    ps.Dispose()
                 Case LabelFillModeList.WebGradation
                     Dim dRectTop As New RectangleF(dRect.X, dRect.Y, dRect.Width, dRect.Height / 2)
                     Dim ps = SharedGraphics.CreatePathCircleRectLRForTop(dRectTop, True)
                     MyFillPathGradient(e.Graphics, ps, mpw.BackColorA, mpw.BackColorB)
+                    ps.Dispose()
                     ps = SharedGraphics.CreatePathCircleRectLRForTop(dRectTop, False)
                     If PatternBorderSizeA - 1 >= 0 Then
                         Dim bufctl As New RectangleF(0, 0, dRectTop.Width + dRectTop.X, dRectTop.Height + dRectTop.Y)
@@ -1027,13 +1039,16 @@ Namespace Forms
                         dRectBottom.Y -= 1
                         dRectBottom.Height += 1
                     End If
+                    ps.Dispose()
                     ps = SharedGraphics.CreatePathCircleRectLRForBottom(dRectBottom, True)
                     MyFillPathGradient(e.Graphics, ps, mpw.BackColorC, mpw.BackColorD)
+                    ps.Dispose()
                     ps = SharedGraphics.CreatePathCircleRectLRForBottom(dRectBottom, False)
                     If PatternBorderSizeA - 1 >= 0 Then
                         Dim bufctl As New RectangleF(dRectBottom.X, dRectBottom.Y, dRectBottom.Width + dRectBottom.X, dRectBottom.Height + dRectBottom.Y)
                         MyDrawPathGradient(e.Graphics, bufctl, ps, mpw.BorderColorC, mpw.BorderColorD)
                     End If
+                    ps.Dispose()
             End Select
             If isMarkL Then
                 Using b As New SolidBrush(mpw.BackColorB)
@@ -1088,10 +1103,12 @@ Namespace Forms
                             e.Graphics.DrawPath(p, ps)
                         End Using
                     End If
+                    ps.Dispose()
                 Case LabelFillModeList.WebGradation
                     Dim dRectTop As New RectangleF(dRect.X, dRect.Y, dRect.Width, dRect.Height / 2)
                     Dim ps = SharedGraphics.CreatePathBevelRectForTop(dRectTop, True, PatternCornerSizeA)
                     MyFillPathGradient(e.Graphics, ps, mpw.BackColorA, mpw.BackColorB)
+                    ps.Dispose()
                     ps = SharedGraphics.CreatePathBevelRectForTop(dRectTop, False, PatternCornerSizeA)
                     If PatternBorderSizeA - 1 >= 0 Then
                         Dim bufctl As New RectangleF(0, 0, dRectTop.Width + dRectTop.X, dRectTop.Height + dRectTop.Y)
@@ -1102,13 +1119,16 @@ Namespace Forms
                         dRectBottom.Y -= 1
                         dRectBottom.Height += 1
                     End If
+                    ps.Dispose()
                     ps = SharedGraphics.CreatePathBevelRectForBottom(dRectBottom, True, PatternCornerSizeA)
                     MyFillPathGradient(e.Graphics, ps, mpw.BackColorC, mpw.BackColorD)
+                    ps.Dispose()
                     ps = SharedGraphics.CreatePathBevelRectForBottom(dRectBottom, False, PatternCornerSizeA)
                     If PatternBorderSizeA - 1 >= 0 Then
                         Dim bufctl As New RectangleF(dRectBottom.X, dRectBottom.Y, dRectBottom.Width + dRectBottom.X, dRectBottom.Height + dRectBottom.Y)
                         MyDrawPathGradient(e.Graphics, bufctl, ps, mpw.BorderColorC, mpw.BorderColorD)
                     End If
+                    ps.Dispose()
             End Select
             ' The text area comes from the shape rectangle, inset 2 pixels on each side. These
             ' styles have no marker offset.
@@ -1142,10 +1162,12 @@ Namespace Forms
                             e.Graphics.DrawPath(p, ps)
                         End Using
                     End If
+                    ps.Dispose()
                 Case LabelFillModeList.WebGradation
                     Dim dRectTop As New RectangleF(dRect.X, dRect.Y, dRect.Width, dRect.Height / 2)
                     Dim ps = SharedGraphics.CreatePathRoundRectForTop(dRectTop, True, PatternCornerSizeA * 2)
                     MyFillPathGradient(e.Graphics, ps, mpw.BackColorA, mpw.BackColorB)
+                    ps.Dispose()
                     ps = SharedGraphics.CreatePathRoundRectForTop(dRectTop, False, PatternCornerSizeA * 2)
                     If PatternBorderSizeA - 1 >= 0 Then
                         Dim bufctl As New RectangleF(0, 0, dRectTop.Width + dRectTop.X, dRectTop.Height + dRectTop.Y)
@@ -1156,13 +1178,16 @@ Namespace Forms
                         dRectBottom.Y -= 1
                         dRectBottom.Height += 1
                     End If
+                    ps.Dispose()
                     ps = SharedGraphics.CreatePathRoundRectForBottom(dRectBottom, True, PatternCornerSizeA * 2)
                     MyFillPathGradient(e.Graphics, ps, mpw.BackColorC, mpw.BackColorD)
+                    ps.Dispose()
                     ps = SharedGraphics.CreatePathRoundRectForBottom(dRectBottom, False, PatternCornerSizeA * 2)
                     If PatternBorderSizeA - 1 >= 0 Then
                         Dim bufctl As New RectangleF(dRectBottom.X, dRectBottom.Y, dRectBottom.Width + dRectBottom.X, dRectBottom.Height + dRectBottom.Y)
                         MyDrawPathGradient(e.Graphics, bufctl, ps, mpw.BorderColorC, mpw.BorderColorD)
                     End If
+                    ps.Dispose()
             End Select
             Dim rect As New RectangleF(dRect.X + 2, 1, dRect.Width - 4, Me.Height)
             MyDrawString(e.Graphics, rect, mpw.ForeColorA)
