@@ -456,7 +456,7 @@ Namespace Forms
             Dim errMsg As String
             ' Message placeholders: $param1$ is the integer digit count, $param2$ is
             ' DecimalPlaces, $param3$ says whether a minus sign is allowed.
-            If SharedCheck.IsNumeric(retStr, True, Integer.MaxValue, Integer.MaxValue) = False Then
+            If SharedCheck.IsNumeric(retStr, Me.IsNumericMinus, Me.MaxNumericSeisu, Me.DecimalPlaces) = False Then
                 errMsg = MyForm.MyErrMessage.ErrMsgNumericOnly
                 errMsg = errMsg.Replace("$param1$", Me.MaxNumericSeisu.ToString)
                 errMsg = errMsg.Replace("$param2$", Me.DecimalPlaces.ToString)
