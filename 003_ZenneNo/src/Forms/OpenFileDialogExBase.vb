@@ -330,8 +330,9 @@ Namespace Forms
             System.Environment.CurrentDirectory = Application.StartupPath
             Select Case _filePathSaveDirMode
                 Case FilePathSaveDirModeList.Normal
-                    ' In Normal mode FilePathSaveDir is used on its own and must not be empty;
-                    ' GetFullPath rejects an empty string.
+                    ' In Normal mode FilePathSaveDir is used on its own; an empty value
+                    ' stores the file in the program folder.
+                    If Me.FilePathSaveDir = "" Then Return ""
                     Return System.IO.Path.GetFullPath(Me.FilePathSaveDir)
                 Case FilePathSaveDirModeList.ApplicationData
                     myDirPath = SharedApplication.GetSpFolderApplicationData
@@ -348,7 +349,9 @@ Namespace Forms
         End Function
 
         Private Function MyFPathFullPath() As String
-            Return MyFPathDirPath() & "\" & MyFPathFileName()
+            Dim dirPath As String = MyFPathDirPath()
+            If dirPath = "" Then Return System.IO.Path.GetFullPath(MyFPathFileName())
+            Return dirPath & "\" & MyFPathFileName()
         End Function
 
         Private Function MyFPathFileName() As String
