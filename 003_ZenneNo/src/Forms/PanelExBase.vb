@@ -160,6 +160,11 @@ Namespace Forms
             MyBase.OnControlAdded(e)
         End Sub
 
+        Protected Overrides Sub OnControlRemoved(ByVal e As System.Windows.Forms.ControlEventArgs)
+            RemoveHandler e.Control.LocationChanged, AddressOf AddControlLocationChanged
+            MyBase.OnControlRemoved(e)
+        End Sub
+
         Private Sub AddControlLocationChanged(ByVal sender As Object, ByVal e As System.EventArgs)
             If BorderStyleEx = BorderStyleList.None Then Exit Sub
             ' Only with AutoScroll on, where scrolling moves children.
