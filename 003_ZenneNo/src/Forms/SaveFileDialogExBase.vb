@@ -282,10 +282,13 @@ Namespace Forms
 
             Select Case _filePathSaveDirMode
 
-                ' In Normal mode FilePathSaveDir is the whole path, so it must not be empty
-                ' because Path.GetFullPath rejects an empty string.
+                ' In Normal mode FilePathSaveDir is the whole path. An empty value stores the
+                ' file in the program folder.
                 Case FilePathSaveDirModeList.Normal
 
+                    If String.IsNullOrEmpty(FilePathSaveDir) Then
+                        Return ""
+                    End If
                     Return Path.GetFullPath(FilePathSaveDir)
 
                 Case FilePathSaveDirModeList.ApplicationData
@@ -307,7 +310,9 @@ Namespace Forms
         End Function
 
         Private Function MyFPathFullPath() As String
-            Return MyFPathDirPath() & "\" & MyFPathFileName()
+            Dim dirPath As String = MyFPathDirPath()
+            If dirPath = "" Then Return Path.GetFullPath(MyFPathFileName())
+            Return dirPath & "\" & MyFPathFileName()
         End Function
 
         Private Function MyFPathFileName() As String
