@@ -133,7 +133,11 @@ Namespace Forms
 
       Public Function CreateShipmentPlanFiles(ByVal spEntitys As List(Of ShipmentPlanEntity), ByVal directory As String) As Boolean
          ' An empty list writes no file and returns True once the directory check passes.
-         If ExportManyFileCheck(directory, spEntitys.Count) = False Then Return False
+         If ExportManyFileCheck(directory, GetCreateFileCount(spEntitys.Count)) = False Then Return False
+         ' Every record is checked before any file is written.
+         For Each spEntity As ShipmentPlanEntity In spEntitys
+            If EasyErrorCheck(spEntity) = False Then Return False
+         Next
          ' One name is built per record. The file count never exceeds the record count, so
          ' fileNames(idx) always exists.
          Dim fileNames As List(Of String) = CreateExportFileNameList(spEntitys.Count)
@@ -168,14 +172,15 @@ Namespace Forms
                Return False
             End If
          End If
+         ' Every row is checked before the target file is opened.
+         For rowCnt As Integer = 0 To spEntitys.Count - 1
+            If EasyErrorCheck(spEntitys(rowCnt)) = False Then
+               Return False
+            End If
+         Next
          Using exportWriter As New IO.ExportFixedWriter
             exportWriter.Open(file, False)
             For rowCnt As Integer = 0 To spEntitys.Count - 1
-               If EasyErrorCheck(spEntitys(rowCnt)) = False Then
-                  ' Returning inside Using still disposes the writer. The target file has already
-                  ' been opened, and earlier rows have already been passed to Write.
-                  Return False
-               End If
                WriteFields(exportWriter, spEntitys(rowCnt))
                exportWriter.Write()
             Next
@@ -213,9 +218,9 @@ Namespace Forms
             SetFieldRW(writer, .ItemName, 25)
             SetFieldRH(writer, .SizeCode, 4)
             SetFieldRW(writer, .HandlingCondition, 10)
-            ' ItemPrice must have a value here, because .Value throws on a Nothing price. This
-            ' check is only guaranteed when IsFieldsErrorCheck is True.
-            Me.SetFieldLN(writer, .ItemPrice.Value, 7)
+            ' A Nothing ItemPrice, possible only when IsFieldsErrorCheck is False, is written as
+            ' zero.
+            Me.SetFieldLN(writer, .ItemPrice.GetValueOrDefault(), 7)
             SetFieldRH(writer, .CoolKbn, 1)
             SetFieldRH(writer, .TdkCode, 12)
             SetFieldRH(writer, .ShipmentPlanDate, 8)
@@ -248,8 +253,9 @@ Namespace Forms
       ''' <summary>出力ファイル数の取得</summary>
       Private Function GetCreateFileCount(ByVal dataCount As Integer) As Integer
          Dim ret As Integer = 0
+         If _splitRecord <= 1 Then Return dataCount
          ret = dataCount \ _splitRecord
-         If dataCount Mod _splitRecord = 0 Then
+         If dataCount Mod _splitRecord <> 0 Then
             ret += 1
          End If
          Return ret
