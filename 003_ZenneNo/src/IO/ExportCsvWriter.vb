@@ -15,6 +15,8 @@ Namespace IO
 		Private _sWriter As System.IO.StreamWriter
 		''' <summary>出力書込用バッファ</summary>
 		Private _writeLineBuffer As New System.Text.StringBuilder()
+		''' <summary>レコードの先頭項目かを表す値</summary>
+		Private _isFirstField As Boolean = True
 #End Region
 
 #Region "プロパティ"
@@ -75,6 +77,7 @@ Namespace IO
 
 			'書込行数インクリメント
 			WriteRows = WriteRows + 1
+			_isFirstField = True
 
 			'書込バッファをクリアする
 			If _writeLineBuffer.Length <> 0 Then
@@ -89,8 +92,9 @@ Namespace IO
 		''' <param name="value"></param>
 		''' <remarks></remarks>
 		Public Sub WriteFieldAppend(ByRef value As String)
-			' The delimiter goes before every field except when the buffer is still empty.
-			If _writeLineBuffer.Length > 0 Then _writeLineBuffer.Append(_delimiter)
+			' The delimiter goes before every field except the first field of a record.
+			If Not _isFirstField Then _writeLineBuffer.Append(_delimiter)
+			_isFirstField = False
 
 			If Not _isEncircle Then
 				_writeLineBuffer.Append(value)
@@ -142,6 +146,7 @@ Namespace IO
 		''' </summary>
 		Protected Friend Overrides Sub InitWrite()
 			MyBase.InitWrite()
+			_isFirstField = True
 			'書込バッファをクリアする
 			If _writeLineBuffer.Length <> 0 Then
 				_writeLineBuffer.Remove(0, _writeLineBuffer.Length)
