@@ -224,6 +224,9 @@ Namespace IO
 					' $param1$ in the message is replaced with the expected field count.
 					SetErrorRow(errorMessage.ErrMsgFieldCountUnder.Replace("$param1$", fieldCount.ToString()), readRowNo)
 					Return ImportDataCsvEntityBase.RecordReadStatusList.CountUnder
+				Case Else 'フィールド数が定義より多い
+					SetErrorRow(errorMessage.ErrMsgFieldUnParse, readRowNo)
+					Return ImportDataCsvEntityBase.RecordReadStatusList.UnParse
 			End Select
 		End Function
 
