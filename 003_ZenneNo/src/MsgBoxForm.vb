@@ -98,7 +98,7 @@ Public Class MsgBoxForm
     ''' <summary>
     ''' The default button comes from InitButtons, so InitButtons has to run before the form loads.
     ''' </summary>
-    Private Sub MsgBoxForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+    Private Sub MsgBoxForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
         Select Case _defaultButton
             Case EnumType.MsbDefaultButton.Button1
                 btnExcute1.Focus()
@@ -132,7 +132,7 @@ Public Class MsgBoxForm
                 Case EnumType.MsbIcon.Warning
                     iconToShow = SystemIcons.Warning
             End Select
-            Me.CreateGraphics().DrawIcon(iconToShow, 15, 15)
+            e.Graphics.DrawIcon(iconToShow, 15, 15)
         End If
     End Sub
 
@@ -246,7 +246,9 @@ Public Class MsgBoxForm
 
 
         ' レイアウトイベントが上手く働いていないようなので強制的に再描画する
-        Me.CreateGraphics().Clear(Me.BackColor)
+        Using g As Graphics = Me.CreateGraphics()
+            g.Clear(Me.BackColor)
+        End Using
 
     End Sub
 
