@@ -33,7 +33,7 @@ Namespace Utility
             ' The Double goes through its default string form, so the Decimal gets the digits that
             ' string shows rather than the full binary value; for example, 0.1 becomes exactly
             ' 0.1.
-            Return MyNumericF(Decimal.Parse(src.ToString), 0)
+            Return MyNumericF(Decimal.Parse(src.ToString, System.Globalization.NumberStyles.Float), 0)
         End Function
 
         ''' <summary>
@@ -84,7 +84,7 @@ Namespace Utility
         ''' </summary>
         ''' <param name="src">変換元</param>
         Public Shared Function NumericF(ByVal src As Double, ByVal flt As Integer) As String
-            Return MyNumericF(Decimal.Parse(src.ToString), flt)
+            Return MyNumericF(Decimal.Parse(src.ToString, System.Globalization.NumberStyles.Float), flt)
         End Function
 
         ''' <summary>
