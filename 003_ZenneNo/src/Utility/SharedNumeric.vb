@@ -15,7 +15,7 @@ Namespace Utility
         ''' <param name="digits">指定した端数処理形式に影響する有効桁数 (0 〜 15) 内の整数</param>
         Public Shared Function RoundUp(ByVal value As Decimal, ByVal digits As Integer) As Decimal
             ' cns is 10 raised to digits, so digits 2 gives 100 and digits -1 gives 0.1.
-            Dim cns As Decimal = Decimal.Parse((10 ^ digits).ToString)
+            Dim cns As Decimal = CDec(10 ^ digits)
             ' This rounds away from zero: RoundUp(1.21, 1) = 1.3 and RoundUp(-1.21, 1) = -1.3.
             If value > 0 Then
                 Return Math.Ceiling(value * cns) / cns
@@ -28,7 +28,7 @@ Namespace Utility
         ''' <param name="value">丸める数</param>
         ''' <param name="digits">指定した端数処理形式に影響する有効桁数</param>
         Public Shared Function RoundDown(ByVal value As Decimal, ByVal digits As Integer) As Decimal
-            Dim cns As Decimal = Decimal.Parse((10 ^ digits).ToString)
+            Dim cns As Decimal = CDec(10 ^ digits)
             ' This rounds toward zero: RoundDown(1.29, 1) = 1.2 and RoundDown(-1.29, 1) = -1.2.
             If value > 0 Then
                 Return Math.Floor(value * cns) / cns
@@ -41,7 +41,7 @@ Namespace Utility
         ''' <param name="value">丸める数</param>
         ''' <param name="digits">指定した端数処理形式に影響する有効桁数</param>
         Public Shared Function RoundUpDown(ByVal value As Decimal, ByVal digits As Integer) As Decimal
-            Dim cns As Decimal = Decimal.Parse((10 ^ digits).ToString)
+            Dim cns As Decimal = CDec(10 ^ digits)
             ' Halves round away from zero: 2.5 gives 3, -2.5 gives -3, and RoundUpDown(1.25, 1)
             ' gives 1.3.
             If value > 0 Then
