@@ -73,9 +73,10 @@ Namespace Utility
                 ' All elements must therefore share the type that declares the property, or
                 ' GetValue throws.
                 If pro Is Nothing Then pro = obj.GetType.GetProperty(name)
-                ' Equals is called on the property value, so a Nothing value throws. Boxed values
-                ' of different types, such as Integer 1 and Long 1, are not equal.
-                If pro.GetValue(obj, Nothing).Equals(find) Then
+                ' Values are compared with the shared Object.Equals, so a Nothing value matches only
+                ' a Nothing find. Boxed values of different types, such as Integer 1 and Long 1, are
+                ' not equal.
+                If Object.Equals(pro.GetValue(obj, Nothing), find) Then
                     Return True
                 End If
             Next
