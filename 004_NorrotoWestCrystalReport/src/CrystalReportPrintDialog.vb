@@ -181,7 +181,7 @@ Public Class CrystalReportPrintDialog
         End If
 
         '印刷の向き　設定
-        If _myPrintSetting.IsReadComplete = True Then
+        If SettingModePaperOrientation AndAlso _myPrintSetting.IsReadComplete = True Then
             ' A confirmed saved orientation overrides the program orientation set just above.
             If _myPrintSetting.MyPaperOrientation = CrptPaperOrientation.Tate Then
                 optPaperOrientationTate.Checked = True
