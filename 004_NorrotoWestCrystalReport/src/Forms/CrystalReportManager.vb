@@ -233,7 +233,7 @@ Namespace Forms
 
     <ComponentModel.Category("Extend - 保存設定")> _
     <Description("ReplacePrinterNameToFindで見つかったプリンタ名の置換文字を指定します。")> _
-    <DefaultValue(GetType(String), "Nothing")> _
+    <DefaultValue(CType(Nothing, String))> _
     <Browsable(True)> _
     Public Property ReplacePrinterNameToText() As String
       Get
