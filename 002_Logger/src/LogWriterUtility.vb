@@ -364,7 +364,7 @@ Public Class LogWriterUtility
             Return 1
         End If
 
-        Using fs As New FileStream(lwConfigName, FileMode.Open)
+        Using fs As New FileStream(lwConfigName, FileMode.Open, FileAccess.Read)
             MyConfig = CType(s.Deserialize(fs), LogWriterSettings)
             fs.Close()
         End Using

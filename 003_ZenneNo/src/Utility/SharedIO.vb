@@ -49,7 +49,7 @@ Namespace Utility
 
             ' A missing file throws at open. The stream is disposed even though the Return is
             ' inside Using, and the caller must cast the result to stype.
-            Using fs As New FileStream(fname, FileMode.Open)
+            Using fs As New FileStream(fname, FileMode.Open, FileAccess.Read)
                 Return src.Deserialize(fs)
             End Using
 
