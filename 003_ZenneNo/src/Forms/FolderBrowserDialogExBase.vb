@@ -288,6 +288,8 @@ Public Class FolderBrowserDialogExBase
     Select Case _folderPathSaveDirMode
 
       Case FolderPathSaveDirModeList.Normal
+        ' An empty value stores the file in the program folder.
+        If FolderPathSaveDir = "" Then Return ""
         Return System.IO.Path.GetFullPath(FolderPathSaveDir)
 
       Case FolderPathSaveDirModeList.ApplicationData
@@ -307,7 +309,9 @@ Public Class FolderBrowserDialogExBase
 
 #Region " private "
   Private Function MyFPathFullPath() As String
-    Return MyFPathDirPath() & "\" & MyFPathFileName()
+    Dim dirPath As String = MyFPathDirPath()
+    If dirPath = "" Then Return System.IO.Path.GetFullPath(MyFPathFileName())
+    Return dirPath & "\" & MyFPathFileName()
   End Function
 
   Private Function MyFPathFileName() As String

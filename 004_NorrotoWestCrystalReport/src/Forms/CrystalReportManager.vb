@@ -488,6 +488,8 @@ Namespace Forms
       Select Case _printSettingSaveDirMode
         Case PrintSettingSaveDirModeList.Normal
           '絶対、相対のどちらでもOK
+          ' An empty value stores the file in the program folder.
+          If Me.PrintSettingSaveDir = "" Then Return ""
           Return Path.GetFullPath(Me.PrintSettingSaveDir)
         Case PrintSettingSaveDirModeList.ApplicationData
           p = SharedApplication.GetSpFolderApplicationData()
@@ -503,7 +505,9 @@ Namespace Forms
     End Function
 
     Private Function MyPrintSettingFullPath() As String
-      Return MyPrintSettingDirPath() & "\" & MyPrintSettingFileName()
+      Dim dirPath As String = MyPrintSettingDirPath()
+      If dirPath = "" Then Return Path.GetFullPath(MyPrintSettingFileName())
+      Return dirPath & "\" & MyPrintSettingFileName()
     End Function
 
     ''' <summary>
