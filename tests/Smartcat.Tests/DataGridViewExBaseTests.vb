@@ -16,6 +16,18 @@ Public Class DataGridViewExBaseTests
     End Function
 
     <Fact>
+    Public Sub RowRemoveAtAsksAndKeepsTheRowOnNo()
+        Using f As New FormExBase With {.Name = "FormGrid"}, answers As New DialogAnswerer("No", "Yes")
+            Dim g = NewGrid(f)
+            Assert.False(g.RowRemoveAt(1, False, False))
+            Assert.Equal(3, g.RowCount)
+            Assert.True(g.RowRemoveAt(1, False, False))
+            Assert.Equal(2, g.RowCount)
+            Assert.Equal(2, answers.Messages.Count)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub EnterChecksTheTypedCellAndMovesOnOnlyWhenItPasses()
         Using f As New FormExBase With {.Name = "FormGrid"}
             Dim g = NewGrid(f)

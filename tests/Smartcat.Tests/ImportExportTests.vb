@@ -76,7 +76,7 @@ Public Class ImportExportTests
 
     <Fact>
     Public Sub CsvImportReportsEachFieldAndRowByItsSetting()
-        Dim p = SjisFile("bad.csv", ",ヤマダA,1.234,2024/02/30,あ", "", "123456,山田太郎です,1001,2024/1/1,A", "002,山田", """003,山田")
+        Dim p = SjisFile("bad.csv", ",ヤマダA,1.234,2024/02/30,あ", "", "123456,山田太郎です,1001,2024/1/1,A", "002,山田", """003,山田", "004,山田,1,2024/01/01,ｱ,余分")
         Using reader As New ImportCsvReader(Of CsvRow)(CsvSetting())
             ' A caller's own check joins the field's standard error.
             AddHandler reader.ReadDataErrorChecked, Sub(sender As Object, ByRef e As ReadDataErrorCheckedEventArgs(Of CsvRow)) If e.ReadRowNo = 3 Then reader.SetErrorField("登録済みです。", "Code", 3)
@@ -87,7 +87,7 @@ Public Class ImportExportTests
                           "2::空行です。",
                           "3:Code:桁数は5 Byte以下で入力してください。\n登録済みです。", "3:Name:桁数は10 Byte以下で入力してください。",
                           "3:Amount:-1000以上、1000以下の値を入力してください。", "3:Day:日付(YYYY/MM/DD)で入力してください。",
-                          "4::項目数が不足しています。(5項目)", "5::項目を読み込めません。"}, ErrorLines(reader))
+                          "4::項目数が不足しています。(5項目)", "5::項目を読み込めません。", "6::項目を読み込めません。"}, ErrorLines(reader))
             Assert.True(reader.IsErrorRow(4))
             Assert.Equal(CsvRow.RecordReadStatusList.CountUnder, reader(4).RecordReadStatus)
         End Using
@@ -195,10 +195,14 @@ Public Class ImportExportTests
             writer.WriteFieldAppend("ｱｲｳ")
             writer.WriteFieldAppend(1.5D)
             writer.WriteFieldEnd()
-            Assert.Equal(2, writer.WriteRows)
+            ' An empty first field keeps its place.
+            writer.WriteFieldAppend("")
+            writer.WriteFieldAppend(2)
+            writer.WriteFieldEnd()
+            Assert.Equal(3, writer.WriteRows)
         End Using
-        Assert.Equal("""山田""""太郎"",""12""" & nl & "ｱｲｳ" & vbTab & "1.5" & nl, System.IO.File.ReadAllText(p, Sjis))
-        Assert.Equal(24 + 2 * nl.Length, System.IO.File.ReadAllBytes(p).Length)
+        Assert.Equal("""山田""""太郎"",""12""" & nl & "ｱｲｳ" & vbTab & "1.5" & nl & vbTab & "2" & nl, System.IO.File.ReadAllText(p, Sjis))
+        Assert.Equal(26 + 3 * nl.Length, System.IO.File.ReadAllBytes(p).Length)
     End Sub
 
     <Fact>
@@ -257,6 +261,11 @@ Public Class ImportExportTests
                           "[ 出荷番号：S2 ]の出荷予定データの出力内容に誤りがあります。" & nl & "内容：[ 荷届先電話番号 ]に全角文字が設定されています。"},
                          answerer.Messages.Take(2))
             Assert.StartsWith("指定されたファイルが存在します。", answerer.Messages(2))
+            ' Split into files, a wrong record stops the export before any file is written.
+            Dim many = System.IO.Directory.CreateDirectory(System.IO.Path.Combine(_dir, "many")).FullName
+            writer.SplitRecord = 1
+            Assert.False(writer.CreateShipmentPlanFiles(New List(Of ShipmentPlanEntity) From {Shipment(writer, "S4"), noInvoice}, many))
+            Assert.Empty(System.IO.Directory.GetFiles(many))
         End Using
     End Sub
 
