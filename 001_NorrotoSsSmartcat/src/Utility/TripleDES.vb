@@ -161,8 +161,8 @@ Namespace Utility
         End With
 
         '# 変換されたデータを保持するメモリストリームを作成
-        Using screamMemory As New MemoryStream
-          Using crStream As New CryptoStream(screamMemory, _
+        Using streamMemory As New MemoryStream
+          Using crStream As New CryptoStream(streamMemory, _
                                              desp.CreateEncryptor(tdesKey, _
                                                                   tdesIV), _
                                              CryptoStreamMode.Write)
@@ -171,8 +171,8 @@ Namespace Utility
             crStream.Close()
           End Using
 
-          encVal = BitConverter.ToString(screamMemory.ToArray)
-          screamMemory.Close()
+          encVal = BitConverter.ToString(streamMemory.ToArray)
+          streamMemory.Close()
         End Using
       End Using
 
@@ -200,8 +200,8 @@ Namespace Utility
         End With
 
         '# 変換されたデータを保持するメモリストリームを作成
-        Using screamMemory As New MemoryStream
-          Using crStream As New CryptoStream(screamMemory, _
+        Using streamMemory As New MemoryStream
+          Using crStream As New CryptoStream(streamMemory, _
                                              desp.CreateDecryptor(tdesKey, _
                                                                   tdesIV), _
                                              CryptoStreamMode.Write)
@@ -209,8 +209,8 @@ Namespace Utility
             crStream.Close()
           End Using
 
-          decVal = System.Text.Encoding.UTF8.GetString(screamMemory.ToArray)
-          screamMemory.Close()
+          decVal = System.Text.Encoding.UTF8.GetString(streamMemory.ToArray)
+          streamMemory.Close()
         End Using
       End Using
 
@@ -235,8 +235,8 @@ Namespace Utility
         End With
 
         '# 変換されたデータを保持するメモリストリームを作成
-        Using screamMemory As New MemoryStream
-          Using crStream As New CryptoStream(screamMemory, _
+        Using streamMemory As New MemoryStream
+          Using crStream As New CryptoStream(streamMemory, _
                                              desp.CreateEncryptor(tdesKey, _
                                                                   tdesIV), _
                                              CryptoStreamMode.Write)
@@ -245,8 +245,8 @@ Namespace Utility
             crStream.Close()
           End Using
 
-          encVal = BitConverter.ToString(screamMemory.ToArray)
-          screamMemory.Close()
+          encVal = BitConverter.ToString(streamMemory.ToArray)
+          streamMemory.Close()
         End Using
       End Using
 
@@ -276,8 +276,8 @@ Namespace Utility
         End With
 
         '# 変換されたデータを保持するメモリストリームを作成
-        Using screamMemory As New MemoryStream
-          Using crStream As New CryptoStream(screamMemory, _
+        Using streamMemory As New MemoryStream
+          Using crStream As New CryptoStream(streamMemory, _
                                              desp.CreateDecryptor(tdesKey, _
                                                                   tdesIV), _
                                              CryptoStreamMode.Write)
@@ -285,8 +285,8 @@ Namespace Utility
             crStream.Close()
           End Using
 
-          decVal = System.Text.Encoding.UTF8.GetString(screamMemory.ToArray)
-          screamMemory.Close()
+          decVal = System.Text.Encoding.UTF8.GetString(streamMemory.ToArray)
+          streamMemory.Close()
         End Using
       End Using
 
