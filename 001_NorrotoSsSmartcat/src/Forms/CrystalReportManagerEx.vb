@@ -53,12 +53,12 @@ Namespace Forms
             End If
             ' This is a substring match through Like. An empty printerName becomes "**", which
             ' matches every installed printer, and the first one is taken.
-            Dim hgc As IEnumerable(Of Object) = (From p In PrinterSettings.InstalledPrinters Where p.ToString Like "*" & printerName & "*")
+            Dim matchedPrinters As IEnumerable(Of Object) = (From p In PrinterSettings.InstalledPrinters Where p.ToString Like "*" & printerName & "*")
             ' If nothing matches, nothing is saved, so a later call can still write the
             ' defaults.
-            If hgc IsNot Nothing AndAlso hgc.Any Then
+            If matchedPrinters IsNot Nothing AndAlso matchedPrinters.Any Then
                 Using dm As New PrintDocument
-                    dm.PrinterSettings.PrinterName = hgc.First.ToString
+                    dm.PrinterSettings.PrinterName = matchedPrinters.First.ToString
 
                     '------------------------ 
                     ' プリンタ 
@@ -87,19 +87,19 @@ Namespace Forms
                     '------------------------ 
                     ' 給紙方法 
                     '------------------------ 
-                    Dim lengusi As String = ""
+                    Dim paperSourceName As String = ""
                     ' Here printerName is compared exactly, while the printer lookup above uses a
                     ' substring, so only these exact names choose a tray.
                     If printerName = "Okabe" Then
-                        lengusi = "連続ロール"
+                        paperSourceName = "連続ロール"
                     ElseIf printerName = "SATO" Then
-                        lengusi = "標準"
+                        paperSourceName = "標準"
                     End If
 
                     ' If no tray has the chosen name, the source fields keep their earlier values.
                     For Each pss As Printing.PaperSource In dm.PrinterSettings.PaperSources
-                        If pss.SourceName = lengusi Then
-                            _readPrintSetting.MyPaperSourceName = lengusi
+                        If pss.SourceName = paperSourceName Then
+                            _readPrintSetting.MyPaperSourceName = paperSourceName
                             _readPrintSetting.MyPaperSource = pss.RawKind
                         End If
                     Next
