@@ -105,7 +105,6 @@ Public Class GetInfoUtility
                                ByVal wkArguments As String, _
                                ByVal outFilename As String) As Boolean
         Dim pInfo As New ProcessStartInfo
-        Dim r As Boolean = False
         pInfo.RedirectStandardInput = False
         pInfo.RedirectStandardError = True
         pInfo.RedirectStandardOutput = True
@@ -116,18 +115,15 @@ Public Class GetInfoUtility
         pInfo.Arguments = wkArguments
         '実行
         Using MyProcess As Process = Process.Start(pInfo)
-            Dim wkText As String
             MyProcess.BeginErrorReadLine()
             If outFilename = "" Then
                 MyProcess.StandardOutput.ReadToEnd()
             Else
-                wkText = MyProcess.StandardOutput.ReadToEnd
-                WriteText(outFilename, wkText)
+                WriteText(outFilename, MyProcess.StandardOutput.ReadToEnd)
             End If
             MyProcess.WaitForExit()
         End Using
-        r = True
-        Return r
+        Return True
 
     End Function
 
@@ -349,11 +345,6 @@ Public Class GetInfoUtility
         Dim logMode As AbstractDataBaseManager.SqlLogExportModeList = SharedInfo.MyDatabase.SqlLogExportMode
         Dim logFilePath As String = SharedInfo.MyDatabase.SqlLogFilePath
         Dim logFileName As String = SharedInfo.MyDatabase.SqlLogFileName
-        If SharedInfo.MyDatabase.SqlLogFileName Is Nothing Then
-        Else
-            logFilePath = SharedInfo.MyDatabase.SqlLogFilePath
-            logFileName = SharedInfo.MyDatabase.SqlLogFileName
-        End If
 
         Try
         SharedInfo.MyDatabase.SqlLogExportMode = AbstractDataBaseManager.SqlLogExportModeList.Disabled
