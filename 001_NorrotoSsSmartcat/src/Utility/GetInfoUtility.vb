@@ -358,17 +358,17 @@ Public Class GetInfoUtility
 
         Using reader As AbstractDataReader = SharedInfo.MyDatabase.ExecuteReader(strSql)
         Dim s As String
-        Using testWriter As New ExportCsvWriter
-            testWriter.IsEncircle = False
-            testWriter.Delimiter = ","
-            testWriter.Open(WorkFolderData & "\" & outCSV, False)
+        Using csvWriter As New ExportCsvWriter
+            csvWriter.IsEncircle = False
+            csvWriter.Delimiter = ","
+            csvWriter.Open(WorkFolderData & "\" & outCSV, False)
             Do While reader.Read
                 For i As Integer = 0 To reader.FieldCount - 1
                     ' CR and LF are removed so that each database row stays on a single CSV line.
                     s = reader.Item(i).ToString.Replace(vbCr, "").Replace(vbLf, "")
-                    testWriter.WriteFieldAppend(s)
+                    csvWriter.WriteFieldAppend(s)
                 Next
-                testWriter.WriteFieldEnd()
+                csvWriter.WriteFieldEnd()
             Loop
         End Using
         End Using
