@@ -1176,32 +1176,31 @@ Public Class DataGridViewExBase
             End If
 
             Dim befRowInfo As DataGridViewRow = Me.Rows(index)
-            Dim isDeleted As Boolean = False
+            Dim isCancel As Boolean = False
 
-            ' isDeleted holds True when the removal is to be cancelled.
             If isEvent Then
 
                 Dim userDeletingArgs As New UserPreDeletingRowEventArgs(Me.Rows(index))
-                userDeletingArgs.Cancel = isDeleted
+                userDeletingArgs.Cancel = isCancel
                 RaiseEvent UserPreDeletingRow(Me, userDeletingArgs)
-                isDeleted = userDeletingArgs.Cancel
+                isCancel = userDeletingArgs.Cancel
 
             End If
 
-            If isDeleted = False Then
-                isDeleted = (RowDeleteMsg() = False)
+            If isCancel = False Then
+                isCancel = (RowDeleteMsg() = False)
             End If
 
             ' MyBase.OnUserDeletingRow is called rather than the override, so subscribers get
             ' UserDeletingRow without the override asking for confirmation a second time.
             If isEvent Then
                 Dim rowCancelArgs As New DataGridViewRowCancelEventArgs(Me.Rows(index))
-                rowCancelArgs.Cancel = isDeleted
+                rowCancelArgs.Cancel = isCancel
                 MyBase.OnUserDeletingRow(rowCancelArgs)
                 If rowCancelArgs.Cancel Then
                     Return False
                 End If
-            ElseIf isDeleted Then
+            ElseIf isCancel Then
                 Return False
             End If
 
