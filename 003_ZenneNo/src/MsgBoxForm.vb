@@ -96,9 +96,10 @@ Public Class MsgBoxForm
 #Region "イベント"
 
     ''' <summary>
-    ''' The default button comes from InitButtons, so InitButtons has to run before the form loads.
+    ''' The default button comes from InitButtons, so InitButtons has to run before the form is
+    ''' shown. Focus takes effect only once the form is visible.
     ''' </summary>
-    Private Sub MsgBoxForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
+    Private Sub MsgBoxForm_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
         Select Case _defaultButton
             Case EnumType.MsbDefaultButton.Button1
                 btnExcute1.Focus()
