@@ -1367,18 +1367,18 @@ L_ConnectEnd:
     ''' <remarks></remarks>
     Private Sub StartMailer(ByVal attachments As List(Of String))
         Dim sendParam As StringBuilder
-        Dim filePaths As New List(Of String)
+        Dim folderPaths As New List(Of String)
         ' Each distinct folder holding an attachment is opened once. This happens even when
         ' NoMail.txt later cancels the draft. An empty attachment path makes GetDirectoryName
         ' throw.
         For Each filePath As String In attachments
             Dim dirPath As String = System.IO.Path.GetDirectoryName(filePath)
-            If Not filePaths.Exists(Function(x) x = dirPath) Then
-                filePaths.Add(System.IO.Path.GetDirectoryName(filePath))
+            If Not folderPaths.Exists(Function(x) x = dirPath) Then
+                folderPaths.Add(System.IO.Path.GetDirectoryName(filePath))
             End If
         Next
-        For Each foldr As String In filePaths
-            System.Diagnostics.Process.Start(foldr)
+        For Each folderPath As String In folderPaths
+            System.Diagnostics.Process.Start(folderPath)
         Next
         'メール送信オプション
         If System.IO.File.Exists(String.Concat(Application.StartupPath, NO_MAIL_DEBUG)) Then
