@@ -1374,7 +1374,7 @@ L_ConnectEnd:
         For Each filePath As String In attachments
             Dim dirPath As String = System.IO.Path.GetDirectoryName(filePath)
             If Not folderPaths.Exists(Function(x) x = dirPath) Then
-                folderPaths.Add(System.IO.Path.GetDirectoryName(filePath))
+                folderPaths.Add(dirPath)
             End If
         Next
         For Each folderPath As String In folderPaths
