@@ -6,7 +6,8 @@ Imports ZenneNo.Utility
 
 ''' <summary>
 ''' The rules the program's screen rests on: error messages gathered per control and over the
-''' form, Shift_JIS byte handling, the value checks, and SQL text built line by line.
+''' form, Shift_JIS byte handling, the value checks, SQL text built line by line, and the ordered
+''' dictionary of a checked list.
 ''' </summary>
 Public Class InputRulesTests
 
@@ -109,6 +110,18 @@ Public Class InputRulesTests
         sql.Clear()
         sql.AddSqlLine("COMMIT")
         Assert.Equal("COMMIT" & vbCrLf, sql.ToSql())
+    End Sub
+
+    <Fact>
+    Public Sub DictionaryListKeepsItsOrderWhenAKeyIsRemovedAndAddedAgain()
+        Dim d As New ZenneNo.Collections.DictionaryList(Of String, Integer)
+        d.Add("a", 1)
+        d.Add("b", 2)
+        d.Remove("a")
+        d.Add("a", 3)
+        Assert.Equal("b", d.GetKey(0))
+        Assert.Equal(1, d.GetIndex("a"))
+        Assert.Equal(3, d(1))
     End Sub
 
 End Class

@@ -1,7 +1,7 @@
 Namespace Collections
     ''' <summary>
-    ''' Keeps keys in insertion order so entries can be read by position. Only Add and Clear here
-    ''' update the order lists.
+    ''' Keeps keys in insertion order so entries can be read by position. Only Add, Remove and Clear
+    ''' here update the order lists.
     ''' </summary>
     Public Class DictionaryList(Of TKey, TValue)
         Inherits Dictionary(Of TKey, TValue)
@@ -43,6 +43,19 @@ Namespace Collections
             ' key added gets index 2.
             Me._keyToIndex.Add(key, Me._keyToIndex.Count)
         End Sub
+
+        ''' <summary>
+        ''' Later keys move up one position, so a removed key can be added again at the end.
+        ''' </summary>
+        Public Overloads Function Remove(ByVal key As TKey) As Boolean
+            If Not MyBase.Remove(key) Then Return False
+            Me._indexToKey.RemoveAt(Me._keyToIndex(key))
+            Me._keyToIndex.Clear()
+            For i As Int32 = 0 To Me._indexToKey.Count - 1
+                Me._keyToIndex.Add(Me._indexToKey(i), i)
+            Next
+            Return True
+        End Function
 
         Public Overloads Sub Clear()
             Me._indexToKey.Clear()
