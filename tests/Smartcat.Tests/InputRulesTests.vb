@@ -6,8 +6,8 @@ Imports ZenneNo.Utility
 
 ''' <summary>
 ''' The rules the program's screen rests on: error messages gathered per control and over the
-''' form, Shift_JIS byte handling, the value checks, SQL text built line by line, and the ordered
-''' dictionary of a checked list.
+''' form, Shift_JIS byte handling, the value checks, SQL text built line by line, the ordered
+''' dictionary of a checked list, and the round-ended shapes of labels.
 ''' </summary>
 Public Class InputRulesTests
 
@@ -122,6 +122,15 @@ Public Class InputRulesTests
         Assert.Equal("b", d.GetKey(0))
         Assert.Equal(1, d.GetIndex("a"))
         Assert.Equal(3, d(1))
+    End Sub
+
+    <Fact>
+    Public Sub RoundEndedShapesKeepTheirHeightWhenMovedRight()
+        Dim r As New Drawing.RectangleF(30, 0, 100, 20)
+        For Each shape In {SharedGraphics.CreatePathCircleRectL(r), SharedGraphics.CreatePathCircleRectLR(r), SharedGraphics.CreatePathCircleRectR(r)}
+            Assert.Equal(0.0F, shape.GetBounds().Top, 2)
+            Assert.Equal(20.0F, shape.GetBounds().Height, 2)
+        Next
     End Sub
 
 End Class

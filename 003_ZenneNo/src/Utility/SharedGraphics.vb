@@ -357,9 +357,9 @@ Namespace Utility
 
             '表示用座標の作成
             Dim gp As New Drawing2D.GraphicsPath
-            ' The arc diameter is Height - X, and the sweep from 90 to 270 degrees draws the left
+            ' The arc diameter is Height - Y, and the sweep from 90 to 270 degrees draws the left
             ' half. With X = 0 and a height of 20, the straight top edge starts at x = 10.
-            gp.AddArc(drawRect.X, drawRect.Y, drawRect.Height - drawRect.X, drawRect.Height - drawRect.X, 90, 180)
+            gp.AddArc(drawRect.X, drawRect.Y, drawRect.Height - drawRect.Y, drawRect.Height - drawRect.Y, 90, 180)
 
             gp.AddLine(drawRect.X + drawRect.Height / 2, drawRect.Y, drawRect.Width, drawRect.Y)
 
@@ -382,14 +382,14 @@ Namespace Utility
             Dim gp As New Drawing2D.GraphicsPath
 
             '左半分を丸くする
-            gp.AddArc(drawRect.X, drawRect.Y, drawRect.Height - drawRect.X, drawRect.Height - drawRect.X, 90, 180)
+            gp.AddArc(drawRect.X, drawRect.Y, drawRect.Height - drawRect.Y, drawRect.Height - drawRect.Y, 90, 180)
 
             ' The right semicircle sits in the box that starts Height units before X + Width. With
             ' X = 0, a height of 20 and a width of 100, that box spans 80 to 100.
             gp.AddLine(drawRect.X + drawRect.Height / 2, drawRect.Y, drawRect.X + drawRect.Width - drawRect.Height, drawRect.Y)
 
             '右半分を丸くする
-            gp.AddArc(drawRect.X + drawRect.Width - drawRect.Height, drawRect.Y, drawRect.Height - drawRect.X, drawRect.Height - drawRect.X, 270, 180)
+            gp.AddArc(drawRect.X + drawRect.Width - drawRect.Height, drawRect.Y, drawRect.Height - drawRect.Y, drawRect.Height - drawRect.Y, 270, 180)
 
             '下部ライン
             gp.AddLine(drawRect.X + drawRect.Width - drawRect.Height, drawRect.Height, drawRect.X + drawRect.Height / 2, drawRect.Height)
@@ -412,7 +412,7 @@ Namespace Utility
             gp.AddLine(drawRect.X, drawRect.Y, drawRect.X + drawRect.Width - drawRect.Height, drawRect.Y)
 
             '右半分を丸くする
-            gp.AddArc(drawRect.X + drawRect.Width - drawRect.Height, drawRect.Y, drawRect.Height - drawRect.X, drawRect.Height - drawRect.X, 270, 180)
+            gp.AddArc(drawRect.X + drawRect.Width - drawRect.Height, drawRect.Y, drawRect.Height - drawRect.Y, drawRect.Height - drawRect.Y, 270, 180)
 
             gp.AddLine(drawRect.X + drawRect.Width - drawRect.Height, drawRect.Height, drawRect.X, drawRect.Height)
 
