@@ -162,6 +162,17 @@ Public Class FormExBaseTests
                 Assert.Contains(Color.LavenderBlush.ToArgb(), pixels)
                 Assert.Contains(Color.Maroon.ToArgb(), pixels)
             End Using
+
+            ' Beside the box, the one-line balloon is as tall as its two corners, the gap and its
+            ' arrow on that side (15 + 15 + 5 + 10).
+            f.ErrorToolTip.ShowAlign = SameToolTip.ShowAlignList.RightMiddle
+            f.Controls("txtName").Focus()
+            code.Focus()
+            Application.DoEvents()
+            Dim balloon = f.OwnedForms.Single()
+            Using g = balloon.CreateGraphics()
+                Assert.InRange(balloon.Region.GetBounds(g).Height, 45.0F, 60.0F)
+            End Using
         End Using
     End Sub
 

@@ -539,13 +539,15 @@ Public Partial Class SameToolTip
         '描画Rect
         Dim retDrawRect As New Point
 
-        If (mode = 0) OrElse (mode = 2) Then
+        ' The mode is set below, so the side the arrow goes on is read from the position: Top and
+        ' Bottom positions have it on the top or bottom edge, Left and Right ones on a side edge.
+        If align < ShowAlignList.LeftTop Then
             ' Keeps the body wide enough for two corners, the gap and the arrow. With the defaults
             ' this is 15 × 2 + 5 + 10 = 45.
             If drawWidth < minSize Then drawWidth = minSize
         End If
 
-        If (mode = 1) OrElse (mode = 3) Then
+        If align >= ShowAlignList.LeftTop Then
             If drawHeight < minSize Then drawHeight = minSize
         End If
 
