@@ -333,6 +333,28 @@ Public Class FormExBaseTests
     End Function
 
     <Fact>
+    Public Sub EditableComboAndNumericBoxTakeTypedTextAndAChosenItemFillsItsLinkedBox()
+        Using f As New FormExBase With {.Name = "FormTyped"}
+            Dim free As New ComboBoxExBase With {.Name = "cmbFree", .TabIndex = 0, .Left = 10}
+            f.Controls.Add(free)
+            Dim amount = NewText(f, "txtAmount", 1, "金額")
+            amount.IsAutoFormat = TextBoxExBase.AutoFormatList.Numeric
+            Dim area = NewCombo(f, "cmbArea", 2)
+            Dim areaName = NewText(f, "txtAreaName", 3, "地域名")
+            area.ChangeItemLinkSetting.Add(New ComboChangeItemLinkSetting With {.LinkControl = areaName})
+            ShowForKeys(f)
+            free.Focus()
+            TypeKeys("ab")
+            Assert.Equal("ab", free.Text)
+            amount.Focus()
+            TypeKeys("1234")
+            Assert.Equal("1234", amount.Text)
+            area.SelectedIndex = 1
+            Assert.Equal("大阪", areaName.Text)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub EnterMovesInTabOrderStoppingOnErrorsAndClicksTheMoveClickButton()
         Using f As New FormExBase With {.Name = "FormEnter"}
             Dim code = NewText(f, "txtCode", 0, "コード")

@@ -1330,7 +1330,8 @@ Namespace Forms
         Protected Overrides Sub OnKeyPress(e As KeyPressEventArgs)
             ' When this returns True the method exits before MyBase.OnKeyPress, so KeyPress
             ' handlers never see a key that would exceed the width limit.
-            If SharedControl.MaxLengthSJisKeyPress(MyBase.Text, MaxLength, SelectedText, e, _isMaxLengthSJis) Then Exit Sub
+            ' A MaxLength of 0, the ComboBox default, means no limit.
+            If MaxLength > 0 AndAlso SharedControl.MaxLengthSJisKeyPress(MyBase.Text, MaxLength, SelectedText, e, _isMaxLengthSJis) Then Exit Sub
             ' Casing is applied before the character check. With AutoCast = Upper and
             ' ErrorCheckType = UpperNarrowChar, a typed "a" becomes "A" first and then passes.
             AutoCastKeyPress(e)
@@ -1449,7 +1450,7 @@ Namespace Forms
 #Region "内部処理 - 入力制御"
         Private Function MaxLengthTextChanged() As Boolean
             If DropDownStyle = ComboBoxStyle.DropDownList Then Return False
-            If Not _isMaxLengthSJis Then Return False
+            If Not _isMaxLengthSJis OrElse MaxLength = 0 Then Return False
             If SharedString.GetByteCount(MyBase.Text) > MaxLength Then
                 Dim selStart As Integer = SelectionStart
                 ' This assignment raises TextChanged and re-enters OnTextChanged, so this method
@@ -1780,7 +1781,7 @@ Namespace Forms
         Private Sub ChangeItemLinkAction(setting As ComboChangeItemLinkSetting)
             Select Case setting.LinkAction
                 Case ComboChangeItemLinkSetting.LinkActionList.DisplayMemberToText
-                    CilActionWriteText(setting, SelectedText)
+                    CilActionWriteText(setting, GetItemText(SelectedItem))
                 Case ComboChangeItemLinkSetting.LinkActionList.ValueMemberToText
                     CilActionWriteText(setting, Me.SelectedValue)
                 Case ComboChangeItemLinkSetting.LinkActionList.MColumn1DisplayMemberToText

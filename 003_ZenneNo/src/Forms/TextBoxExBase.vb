@@ -2142,8 +2142,10 @@ Namespace Forms
                     ' Edit length for Numeric is integer digits plus decimal digits, plus one for
                     ' "." when decimals are allowed, plus one for "-" when minus is allowed. For
                     ' example, Seisu 5, Syosu 2 and minus gives 5+2+1+1 = 9. Commas are not
-                    ' counted because they are removed while editing.
-                    maxByte = MaxNumericSeisu
+                    ' counted because they are removed while editing. When MaxNumericSeisu is 0,
+                    ' the integer digits fall back to the current MaxLength, as in the format check.
+                    maxByte = MaxLength
+                    If MaxNumericSeisu <> 0 Then maxByte = MaxNumericSeisu
                     maxByte += MaxNumericSyosu
                     '.が入ることがある場合！
                     If MaxNumericSyosu >= 1 Then maxByte += 1
