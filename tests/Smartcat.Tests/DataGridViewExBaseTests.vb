@@ -28,6 +28,21 @@ Public Class DataGridViewExBaseTests
     End Sub
 
     <Fact>
+    Public Sub DatabaseNullCellsOfATableReadAsEmptyInTheDuplicateCheck()
+        Using f As New FormExBase With {.Name = "FormGridTable"}, t As New DataTable
+            t.Columns.Add("code")
+            t.Rows.Add("11")
+            t.Rows.Add(DBNull.Value)
+            Dim g As New DataGridViewExBase With {.Name = "grdTable", .ViewItemName = "明細", .AutoGenerateColumns = False, .AllowUserToAddRows = False}
+            g.Columns.Add(New DataGridViewTextBoxColumnExBase With {.Name = "colCode", .HeaderText = "コード", .DataPropertyName = "code", .IsUniqueInput = True})
+            f.Controls.Add(g)
+            g.DataSource = t
+            f.Show()
+            Assert.True(g.ErrorCheckCell(0, 0, "12", True))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub EnterChecksTheTypedCellAndMovesOnOnlyWhenItPasses()
         Using f As New FormExBase With {.Name = "FormGrid"}
             Dim g = NewGrid(f)

@@ -712,19 +712,18 @@ Public Class DataGridViewExBase
 #Region " Declaration -> Function Get Value "
 
     ''' <summary>
-    ''' Nothing comes back as an empty string. Any other value goes through Visual Basic's implicit
-    ''' conversion to String, and DBNull.Value is not Nothing, so it is converted rather than
-    ''' replaced.
+    ''' Nothing and DBNull.Value come back as an empty string. Any other value goes through Visual
+    ''' Basic's implicit conversion to String.
     ''' </summary>
     Default Public ReadOnly Property ItemStr(ByVal columnIndex As Integer, ByVal rowIndex As Integer) As String
         Get
-            If Me.Item(columnIndex, rowIndex).Value Is Nothing Then Return ""
+            If Me.Item(columnIndex, rowIndex).Value Is Nothing OrElse IsDBNull(Me.Item(columnIndex, rowIndex).Value) Then Return ""
             Return Me.Item(columnIndex, rowIndex).Value
         End Get
     End Property
     Default Public ReadOnly Property ItemStr(ByVal columnName As String, ByVal rowIndex As Integer) As String
         Get
-            If Me.Item(columnName, rowIndex).Value Is Nothing Then Return ""
+            If Me.Item(columnName, rowIndex).Value Is Nothing OrElse IsDBNull(Me.Item(columnName, rowIndex).Value) Then Return ""
             Return Me.Item(columnName, rowIndex).Value
         End Get
     End Property
